@@ -102,17 +102,17 @@ internal unsafe partial class Module1
     internal static datacomponent.Set* GetFirstSet(datacomponent.Table3D* table)
     {
         // The three set pointers sit next to each other at offsets 56, 60 and 64.
-        return *(datacomponent.Set**)((byte*)table + 56);
+        return (datacomponent.Set*)*(int*)((byte*)table + 56);
     }
 
     internal static datacomponent.Set* GetSecondSet(datacomponent.Table3D* table)
     {
-        return *(datacomponent.Set**)((byte*)table + 60);
+        return (datacomponent.Set*)*(int*)((byte*)table + 60);
     }
 
     internal static datacomponent.Set* GetThirdSet(datacomponent.Table3D* table)
     {
-        return *(datacomponent.Set**)((byte*)table + 64);
+        return (datacomponent.Set*)*(int*)((byte*)table + 64);
     }
 
     internal static void* DestroyComponent(datacomponent.DataComponent* component, uint flags)
@@ -215,15 +215,15 @@ internal unsafe partial class Module1
             }
             else
             {
-                npsopt.NpsOptName* rightFirst = *(npsopt.NpsOptName**)((byte*)_Right + 4);
-                npsopt.NpsOptName* first = *(npsopt.NpsOptName**)((byte*)vector + 4);
+                npsopt.NpsOptName* rightFirst = (npsopt.NpsOptName*)*(int*)((byte*)_Right + 4);
+                npsopt.NpsOptName* first = (npsopt.NpsOptName*)*(int*)((byte*)vector + 4);
                 // The source fits inside the live elements. It is copied over their front and the
                 // end is moved back, so the vector shrinks to rightCount. For example, 3 names
                 // copied into a 5-name vector leave the end at first + 12 bytes.
                 if (rightCount <= GetVectorSize(vector))
                 {
-                    CopyRangeToDest(rightFirst, *(npsopt.NpsOptName**)((byte*)_Right + 8), first);
-                    *(npsopt.NpsOptName**)((byte*)vector + 8) = (npsopt.NpsOptName*)((byte*)first + rightCount * 4);
+                    CopyRangeToDest(rightFirst, (npsopt.NpsOptName*)*(int*)((byte*)_Right + 8), first);
+                    *(int*)((byte*)vector + 8) = (int)(npsopt.NpsOptName*)((byte*)first + rightCount * 4);
                 }
                 else if (rightCount <= GetVectorCapacity(vector))
                 {
@@ -233,7 +233,7 @@ internal unsafe partial class Module1
                     // rightFirst + 8 bytes.
                     npsopt.NpsOptName* split = (npsopt.NpsOptName*)((byte*)rightFirst + GetVectorSize(vector) * 4);
                     CopyRangeToDest(rightFirst, split, first);
-                    *(npsopt.NpsOptName**)((byte*)vector + 8) = cnk(vector, split, *(npsopt.NpsOptName**)((byte*)_Right + 8), *(npsopt.NpsOptName**)((byte*)vector + 8));
+                    *(int*)((byte*)vector + 8) = (int)cnk(vector, split, (npsopt.NpsOptName*)*(int*)((byte*)_Right + 8), (npsopt.NpsOptName*)*(int*)((byte*)vector + 8));
                 }
                 else
                 {
@@ -247,7 +247,7 @@ internal unsafe partial class Module1
                     // because an empty source took the earlier branch.
                     if (ReserveVector(vector, GetVectorSize(_Right)))
                     {
-                        *(npsopt.NpsOptName**)((byte*)vector + 8) = cnk(vector, *(npsopt.NpsOptName**)((byte*)_Right + 4), *(npsopt.NpsOptName**)((byte*)_Right + 8), *(npsopt.NpsOptName**)((byte*)vector + 4));
+                        *(int*)((byte*)vector + 8) = (int)cnk(vector, (npsopt.NpsOptName*)*(int*)((byte*)_Right + 4), (npsopt.NpsOptName*)*(int*)((byte*)_Right + 8), (npsopt.NpsOptName*)*(int*)((byte*)vector + 4));
                     }
                 }
             }
@@ -295,11 +295,18 @@ internal unsafe partial class Module1
         return (uint)((*(int*)((byte*)vector + 8) - first) >> 2);
     }
 
-    internal static std.NativeHandle* InitEmptyList(std.NativeHandle* list)
+    internal static std.NativeHandle* InitEmptyList(std.NativeHandle* list, std.NativeHandle* source)
     {
         *(int*)((byte*)list + 4) = 0;
         *(int*)((byte*)list + 8) = 0;
         *(int*)((byte*)list + 12) = 0;
+        // The list is rebuilt from the source in a buffer of its own.
+        uint count = (uint)((*(int*)((byte*)source + 8) - *(int*)((byte*)source + 4)) >> 2);
+        if (ReserveList(list, count))
+        {
+            System.Buffer.MemoryCopy((void*)*(int*)((byte*)source + 4), (void*)*(int*)((byte*)list + 4), count * 4, count * 4);
+            *(int*)((byte*)list + 8) = *(int*)((byte*)list + 4) + (int)count * 4;
+        }
         return list;
     }
 
@@ -692,9 +699,9 @@ internal unsafe partial class Module1
         // A new buffer starts empty, so first and last are equal and the end-of-storage pointer is
         // first + capacity * 4.
         npsopt.NpsOptName* storage = cfd((std.NativeRecordK*)vector, _Capacity);
-        *(npsopt.NpsOptName**)((byte*)vector + 4) = storage;
-        *(npsopt.NpsOptName**)((byte*)vector + 8) = storage;
-        *(npsopt.NpsOptName**)((byte*)vector + 12) = (npsopt.NpsOptName*)((byte*)storage + _Capacity * 4);
+        *(int*)((byte*)vector + 4) = (int)storage;
+        *(int*)((byte*)vector + 8) = (int)storage;
+        *(int*)((byte*)vector + 12) = (int)(npsopt.NpsOptName*)((byte*)storage + _Capacity * 4);
         return true;
     }
 
@@ -784,9 +791,9 @@ internal unsafe partial class Module1
             chu();
         }
         datacomponent.Set** storage = chv((std.NativeRecordB*)list, _Capacity);
-        *(datacomponent.Set***)((byte*)list + 4) = storage;
-        *(datacomponent.Set***)((byte*)list + 8) = storage;
-        *(datacomponent.Set***)((byte*)list + 12) = (datacomponent.Set**)((byte*)storage + _Capacity * 4);
+        *(int*)((byte*)list + 4) = (int)storage;
+        *(int*)((byte*)list + 8) = (int)storage;
+        *(int*)((byte*)list + 12) = (int)(datacomponent.Set**)((byte*)storage + _Capacity * 4);
         return true;
     }
 
