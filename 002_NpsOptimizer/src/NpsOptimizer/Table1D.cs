@@ -14,6 +14,17 @@ namespace NpsOptimizer
             pn = tabPtr;
         }
 
+        public unsafe string nameOfSet
+        {
+            get { return NpsOpt.nameOf(*(int*)((byte*)pn + 48)); }
+        }
+
+        /// <summary>The cell's text: a number, "*", or "^" where no data was entered.</summary>
+        public unsafe string getValue(string x)
+        {
+            return NpsOpt.valueOf((std.TreeMap*)((byte*)pn + 52), x);
+        }
+
         /// <summary>
         /// Prints ToString, which this class does not override.
         /// </summary>

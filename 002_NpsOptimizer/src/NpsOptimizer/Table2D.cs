@@ -14,6 +14,21 @@ namespace NpsOptimizer
             pn = tabPtr;
         }
 
+        public unsafe string nameOfSetX
+        {
+            get { return NpsOpt.nameOf((int)Module1.GetTable2DFirstSet(pn)); }
+        }
+
+        public unsafe string nameOfSetY
+        {
+            get { return NpsOpt.nameOf((int)Module1.GetTable2DSecondSet(pn)); }
+        }
+
+        public unsafe string getValue(string x, string y)
+        {
+            return NpsOpt.valueOf((std.TreeMap*)((byte*)pn + 60), x + " " + y);
+        }
+
         /// <summary>
         /// Prints ToString, which this class does not override.
         /// </summary>

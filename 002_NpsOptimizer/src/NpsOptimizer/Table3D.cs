@@ -14,6 +14,26 @@ namespace NpsOptimizer
             pn = tabPtr;
         }
 
+        public unsafe string nameOfSetX
+        {
+            get { return NpsOpt.nameOf((int)Module1.GetFirstSet(pn)); }
+        }
+
+        public unsafe string nameOfSetY
+        {
+            get { return NpsOpt.nameOf((int)Module1.GetSecondSet(pn)); }
+        }
+
+        public unsafe string nameOfSetZ
+        {
+            get { return NpsOpt.nameOf((int)Module1.GetThirdSet(pn)); }
+        }
+
+        public unsafe string getValue(string x, string y, string z)
+        {
+            return NpsOpt.valueOf((std.TreeMap*)((byte*)pn + 68), x + " " + y + " " + z);
+        }
+
         /// <summary>
         /// Prints ToString, which this class does not override.
         /// </summary>
