@@ -4,10 +4,10 @@ set -euo pipefail
 cd "$(dirname "$0")"
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 status=0
-for project in 002_NpsOptimizer/tests/NpsOptimizer.Tests/NpsOptimizer.Tests.csproj; do
+for project in 002_NpsOptimizer/tests/NpsOptimizer.Tests/NpsOptimizer.Tests.csproj 001_StormWISE/tests/StormWISE.Tests/StormWISE.Tests.vbproj; do
     dotnet build "$project" -nologo -v q
     dir=$(dirname "$project")
     name=$(basename "$project" | sed 's/\.[a-z]*proj$//')
-    MONO_IOMAP=all mono "$runner" "$dir/bin/Debug/net48/$name.dll" -noshadow || status=1
+    MONO_IOMAP=all mono "$runner" "$dir/bin/Debug/net48/$name.dll" -noshadow -parallel none || status=1
 done
 exit $status

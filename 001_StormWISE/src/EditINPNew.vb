@@ -1,4 +1,4 @@
-Imports npsoptclr
+Imports NpsOptimizer
 Public Class EditINPNew
 
     Private setListBoxLists As List(Of ListBox)
@@ -10,7 +10,7 @@ Public Class EditINPNew
     ''' </summary>
     Private loaded As Boolean
 
-    Private npsOpt As NpsOpt
+    Private npsOpt As NpsOptimizer.NpsOpt
 
     Private Sub loadTables()
         Dim i As Integer

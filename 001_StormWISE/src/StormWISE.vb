@@ -1,0 +1,33 @@
+''' <summary>
+''' The main window: the View menu (input data, AMPL output, then the land uses from its fourth
+''' item on) over the list of watersheds.
+''' </summary>
+Public Class StormWISE
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents MainMenu As MenuStrip
+    Friend WithEvents ViewMenu As ToolStripMenuItem
+    Friend WithEvents InputDataMenuItem As ToolStripMenuItem
+    Friend WithEvents AmplOutputMenuItem As ToolStripMenuItem
+    Friend WithEvents WaterShedList As ListView
+
+    Public Sub New()
+        Me.MainMenu = New MenuStrip
+        Me.ViewMenu = New ToolStripMenuItem("View")
+        Me.InputDataMenuItem = New ToolStripMenuItem("Input Data...")
+        Me.AmplOutputMenuItem = New ToolStripMenuItem("AMPL Output...")
+        Me.WaterShedList = New ListView
+        Me.ViewMenu.DropDownItems.Add(Me.InputDataMenuItem)
+        Me.ViewMenu.DropDownItems.Add(Me.AmplOutputMenuItem)
+        Me.ViewMenu.DropDownItems.Add(New ToolStripSeparator)
+        Me.MainMenu.Items.Add(Me.ViewMenu)
+        Me.WaterShedList.Dock = DockStyle.Fill
+        Me.WaterShedList.View = View.Details
+        Me.WaterShedList.FullRowSelect = True
+        Me.Controls.Add(Me.WaterShedList)
+        Me.Controls.Add(Me.MainMenu)
+        Me.MainMenuStrip = Me.MainMenu
+        Me.ClientSize = New Size(800, 500)
+        Me.Text = "StormWISE"
+    End Sub
+End Class
