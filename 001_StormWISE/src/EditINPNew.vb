@@ -12,6 +12,13 @@ Public Class EditINPNew
 
     Private npsOpt As NpsOptimizer.NpsOpt
 
+    ''' <summary>The editor of an input data set: the form edits npsOpt in place.</summary>
+    Public Sub New(ByVal npsOpt As NpsOptimizer.NpsOpt)
+        InitializeComponent()
+        Me.npsOpt = npsOpt
+        Me.setListBoxLists = New List(Of ListBox)
+    End Sub
+
     Private Sub loadTables()
         Dim i As Integer
         Me.OneDTabControl.TabPages.Clear()
@@ -197,7 +204,7 @@ Public Class EditINPNew
         Me.loaded = True
     End Sub
 
-    Private Sub EditINPNew_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub EditINPNew_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
         ' -1 means no state was saved, so the designer size and position are kept.
         If Not My.Settings.InpState = -1 Then
@@ -327,7 +334,7 @@ Public Class EditINPNew
 
     End Sub
 
-    Private Sub EditINPNew_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub EditINPNew_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' Save this coordinates of this page in StormWISE config file
         My.Settings.InpState = CInt(Me.WindowState)
         If Me.WindowState = FormWindowState.Normal Then

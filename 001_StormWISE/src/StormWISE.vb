@@ -30,4 +30,34 @@ Public Class StormWISE
         Me.ClientSize = New Size(800, 500)
         Me.Text = "StormWISE"
     End Sub
+
+    Private Sub InputDataMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles InputDataMenuItem.Click
+        Dim dialog As New OpenFileDialog
+        dialog.Title = "Input Data File"
+        If dialog.ShowDialog(Me) = DialogResult.OK Then
+            editInputData(dialog.FileName)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Reads the input data file anew and opens the editor on it: OK writes the data back to the
+    ''' file, Cancel writes nothing. A file that is missing or does not read shows why.
+    ''' </summary>
+    Friend Sub editInputData(ByVal fileName As String)
+        Dim data As NpsOptimizer.NpsOpt
+        Try
+            data = New NpsOptimizer.NpsOpt(fileName)
+        Catch ex As NpsOptimizer.FileNotFoundException
+            MessageBox.Show(ex.ToString(), "StormWISE", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Return
+        Catch ex As NpsOptimizer.InputFileErrorException
+            MessageBox.Show(ex.ToString(), "StormWISE", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Return
+        End Try
+        Using editor As New EditINPNew(data)
+            If editor.ShowDialog(Me) = DialogResult.OK Then
+                data.write(fileName)
+            End If
+        End Using
+    End Sub
 End Class
