@@ -70,7 +70,7 @@ Public Class EditorTests
     End Sub
 
     ''' <summary>Runs answer on the first open form of type T once the modal loop shows it.</summary>
-    Private Shared Sub WhenShown(Of T As Form)(ByVal answer As Action(Of T))
+    Friend Shared Sub WhenShown(Of T As Form)(ByVal answer As Action(Of T))
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
                                    Dim shown As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
