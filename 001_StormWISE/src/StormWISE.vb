@@ -34,12 +34,17 @@ Public Class StormWISE
         Me.Text = "StormWISE"
     End Sub
 
+    ''' <summary>Asks for a file to open; Nothing when the user cancels.</summary>
+    Private Function chooseFile(ByVal title As String) As String
+        Using dialog As New OpenFileDialog
+            dialog.Title = title
+            Return If(dialog.ShowDialog(Me) = DialogResult.OK, dialog.FileName, Nothing)
+        End Using
+    End Function
+
     Private Sub InputDataMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles InputDataMenuItem.Click
-        Dim dialog As New OpenFileDialog
-        dialog.Title = "Input Data File"
-        If dialog.ShowDialog(Me) = DialogResult.OK Then
-            editInputData(dialog.FileName)
-        End If
+        Dim fileName As String = chooseFile("Input Data File")
+        If fileName IsNot Nothing Then editInputData(fileName)
     End Sub
 
     ''' <summary>
@@ -65,11 +70,8 @@ Public Class StormWISE
     End Sub
 
     Private Sub AmplOutputMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles AmplOutputMenuItem.Click
-        Dim dialog As New OpenFileDialog
-        dialog.Title = "AMPL Output File"
-        If dialog.ShowDialog(Me) = DialogResult.OK Then
-            readAmplOutput(dialog.FileName)
-        End If
+        Dim fileName As String = chooseFile("AMPL Output File")
+        If fileName IsNot Nothing Then readAmplOutput(fileName)
     End Sub
 
     ''' <summary>
