@@ -273,6 +273,10 @@ namespace NpsOptimizer
             for (int k = 2; k < close; k += 2)
             {
                 int s;
+                if (k + 1 < close && words[k + 1] != ",")
+                {
+                    throw error(line, "sets of a param are separated by ','");
+                }
                 if (!components.TryGetValue(words[k], out s) || componentType(s) != SetType)
                 {
                     throw error(line, "set '" + words[k] + "' not declared");

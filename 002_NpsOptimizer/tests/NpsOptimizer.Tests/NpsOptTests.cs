@@ -66,6 +66,7 @@ public class NpsOptTests
     [InlineData("set A := x y\nparam P {A} := x 1 ;", "missing ';'")]
     [InlineData("set A x y ;", "missing ':='")]
     [InlineData("set A := x ;\nparam P {B} := x 1 ;", "'B' not declared")]
+    [InlineData("set A := x ;\nparam P {A A} := x x 1 ;", "separated by ','")]
     [InlineData("set A := x ;\nparam P {A} := y 1 ;", "not a member")]
     [InlineData("set A := x ;\nset B := u ;\nparam P {A, B} := x u 1 x ;", "cut short")]
     [InlineData("set A := x ;\nparam P {A} := x ten ;", "not a value")]
