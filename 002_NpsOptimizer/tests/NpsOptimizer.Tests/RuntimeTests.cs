@@ -111,4 +111,23 @@ public unsafe class RuntimeTests
         }
         Assert.Equal(before + 1, Module1.invalidParameterReports);
     }
+
+    [Fact]
+    public void CopyAssignRebuildsTheListInABufferOfItsOwn()
+    {
+        var source = (std.NativeHandle*)Module1.@new(16);
+        Module1.ReserveList(source, 2);
+        int* slots = (int*)*(int*)((byte*)source + 4);
+        slots[0] = 0x1234;
+        slots[1] = 0x5678;
+        *(int*)((byte*)source + 8) = (int)(slots + 2);
+
+        var target = (std.NativeHandle*)Module1.@new(16);
+        std.NativeHandle.CopyAssign(target, source);
+        int* copied = (int*)*(int*)((byte*)target + 4);
+        Assert.True(copied != slots);
+        Assert.Equal(new[] { 0x1234, 0x5678 }, new[] { copied[0], copied[1] });
+        Assert.Equal((int)(copied + 2), *(int*)((byte*)target + 8));
+        Assert.Equal(2u, Module1.GetListCapacity(target));
+    }
 }
