@@ -55,10 +55,7 @@ Public Class StormWISE
         Dim data As NpsOptimizer.NpsOpt
         Try
             data = New NpsOptimizer.NpsOpt(fileName)
-        Catch ex As NpsOptimizer.FileNotFoundException
-            MessageBox.Show(ex.ToString(), "StormWISE", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            Return
-        Catch ex As NpsOptimizer.InputFileErrorException
+        Catch ex As Exception When TypeOf ex Is NpsOptimizer.FileNotFoundException OrElse TypeOf ex Is NpsOptimizer.InputFileErrorException
             MessageBox.Show(ex.ToString(), "StormWISE", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Return
         End Try

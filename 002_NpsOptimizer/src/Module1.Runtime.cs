@@ -496,7 +496,7 @@ internal unsafe partial class Module1
         *(int*)((byte*)tree + 8) = 0;
     }
 
-    private static void DestroyStrings(int value, int strings)
+    internal static void DestroyStrings(int value, int strings)
     {
         for (int i = 0; i < strings; i++)
         {

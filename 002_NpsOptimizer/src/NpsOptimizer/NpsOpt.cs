@@ -118,7 +118,7 @@ namespace NpsOptimizer
                 {
                     kept[key] = valueOf(values, key);
                 }
-                Module1.EraseAll(values, 69, value => { Module1.ctc((std.ResourceHandle*)value); Module1.ctc((std.ResourceHandle*)(value + 28)); });
+                Module1.EraseAll(values, 69, value => Module1.DestroyStrings(value, 2));
                 foreach (KeyValuePair<string, string> entry in kept)
                 {
                     setValue(table, entry.Key, entry.Value);
@@ -444,41 +444,38 @@ namespace NpsOptimizer
         }
 
         /// <summary>The node of a key in a table's values, or 0.</summary>
-        private static int findValue(std.TreeMap* values, std.ResourceHandle* key)
+        private static int findValue(std.TreeMap* values, string text)
         {
+            std.ResourceHandle key;
+            Module1.ctb(&key);
+            Module1.AssignString(&key, text);
             std.TreeMap.iterator found;
-            Module1.FindTreeMapIterator(values, &found, key);
+            Module1.FindTreeMapIterator(values, &found, &key);
             int node = *(int*)((byte*)&found + 4);
-            bool match = node != *(int*)((byte*)values + 4) && Module1.CompareStrings((std.ResourceHandle*)(node + 12), key) == 0;
+            bool match = node != *(int*)((byte*)values + 4) && Module1.CompareStrings((std.ResourceHandle*)(node + 12), &key) == 0;
+            Module1.ctc(&key);
             return match ? node : 0;
         }
 
         /// <summary>The cell's text; a combination not held reads "^".</summary>
         internal static string valueOf(std.TreeMap* values, string text)
         {
-            std.ResourceHandle key;
-            Module1.ctb(&key);
-            Module1.AssignString(&key, text);
-            int node = findValue(values, &key);
-            Module1.ctc(&key);
+            int node = findValue(values, text);
             return node == 0 ? "^" : Module1.ReadString((std.ResourceHandle*)(node + 40));
         }
 
         private static void setValue(int table, string text, string value)
         {
             std.TreeMap* values = valuesOf(table);
-            std.ResourceHandle key;
-            Module1.ctb(&key);
-            Module1.AssignString(&key, text);
-            int node = findValue(values, &key);
+            int node = findValue(values, text);
             if (node == 0)
             {
                 node = Module1.NewNode(72);
-                Module1.ctb((std.ResourceHandle*)(node + 12), &key);
+                Module1.ctb((std.ResourceHandle*)(node + 12));
+                Module1.AssignString((std.ResourceHandle*)(node + 12), text);
                 Module1.ctb((std.ResourceHandle*)(node + 40));
                 Module1.InsertNode(values, 69, node);
             }
-            Module1.ctc(&key);
             Module1.AssignString((std.ResourceHandle*)(node + 40), value);
         }
     }
