@@ -126,7 +126,10 @@ namespace NpsOptimizer
             }
         }
 
-        /// <summary>True when every combination of every table's members holds a number or "*".</summary>
+        /// <summary>
+        /// True when every combination of every table's members holds a number or "*". RMAX_TOT and
+        /// POLLUTANT_REDUCTION are left out: the editor does not show them, so it cannot fill them.
+        /// </summary>
         public bool isValid
         {
             get
@@ -134,7 +137,7 @@ namespace NpsOptimizer
                 foreach (string name in fileOrder)
                 {
                     int table = components[name];
-                    if (componentType(table) == SetType)
+                    if (componentType(table) == SetType || name == "RMAX_TOT" || name == "POLLUTANT_REDUCTION")
                     {
                         continue;
                     }

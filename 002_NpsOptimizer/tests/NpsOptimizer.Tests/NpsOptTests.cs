@@ -100,7 +100,8 @@ public class NpsOptTests
     [Fact]
     public void AnAddedMemberReadsEmptyUntilItsValuesAreGiven()
     {
-        var data = new NpsOpt(File("set A := x ;\nset B := u ;\nparam P {A} := x 1 ;\nparam Q {A, B} := x u 2 ;\n"));
+        var data = new NpsOpt(File("set A := x ;\nset B := u ;\nparam P {A} := x 1 ;\nparam Q {A, B} := x u 2 ;\n" +
+            "param RMAX_TOT {A} := x 1 ;\nparam POLLUTANT_REDUCTION {A} := x 1 ;\n"));
         Assert.True(data.isValid);
         data.addMember("A", "w");
         data.addMember("A", "w");
@@ -112,6 +113,8 @@ public class NpsOptTests
         data.changeValue("P", "w", "3");
         Assert.False(data.isValid);
         data.changeValue("Q", "u", "w", "*");
+        // The two tables the editor does not show may stay empty.
+        Assert.Equal("^", data.getTable1D("RMAX_TOT").getValue("w"));
         Assert.True(data.isValid);
     }
 
