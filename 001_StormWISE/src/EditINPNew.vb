@@ -208,7 +208,7 @@ Public Class EditINPNew
 
         ' -1 means no state was saved, so the designer size and position are kept.
         If Not My.Settings.InpState = -1 Then
-            Me.ClientSize = My.Settings.InpSize
+            Me.Size = My.Settings.InpSize
             Me.Location = My.Settings.InpLoc
             Me.WindowState = CType(My.Settings.InpState, System.Windows.Forms.FormWindowState)
         End If

@@ -88,7 +88,9 @@ Public Class EditorTests
         Dim complete As String = "set A := x y ;" & vbLf & "param P {A} := x 1 y 2 ;" & vbLf
         File.WriteAllText(path, complete)
         Dim main As New Global.StormWISE.StormWISE
+        Dim firstSize, secondSize As Drawing.Size
         WhenShown(Of EditINPNew)(Sub(editor)
+                                     firstSize = editor.Size
                                      Grid(editor.OneDTabControl, 0).Rows(0).Cells(1).Value = "11"
                                      editor.butCancel.PerformClick()
                                  End Sub)
@@ -96,11 +98,14 @@ Public Class EditorTests
         Assert.Equal(complete, File.ReadAllText(path))
 
         WhenShown(Of EditINPNew)(Sub(editor)
+                                     secondSize = editor.Size
                                      Grid(editor.OneDTabControl, 0).Rows(0).Cells(1).Value = "12"
                                      editor.butOK.PerformClick()
                                  End Sub)
         main.editInputData(path)
         Assert.Equal("12", New NpsOptimizer.NpsOpt(path).getTable1D("P").getValue("x"))
+        ' The saved size comes back as it was, with no frame added.
+        Assert.Equal(firstSize, secondSize)
         main.Dispose()
     End Sub
 End Class
