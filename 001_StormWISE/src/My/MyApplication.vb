@@ -27,6 +27,8 @@ Handles Me.Startup
                 ' 5000 ms gives the five second splash; AutoReset stays on, so the handler must
                 ' disable the timer.
                 .aTimer.Interval = 5000
+                ' The splash form marshals the handler to the UI thread, which the form is disposed on.
+                .aTimer.SynchronizingObject = .sScreen
                 .aTimer.Enabled = True
 
                 .sScreen.Show()
@@ -44,12 +46,12 @@ Handles Me.Startup
         Private sScreen As New SplashScreen
 
         ''' <summary>
-        ''' Runs on a thread pool thread, not the UI thread, since no SynchronizingObject is set.
+        ''' Runs on the UI thread, through the splash form as the timer's SynchronizingObject.
         ''' </summary>
         Public Sub OnTimedEvent(ByVal source As Object, ByVal e As System.Timers.ElapsedEventArgs)
-            ' Kill the thing for good
-            Me.sScreen.Dispose()
+            ' Kill the thing for good: the timer first, so it stops even if Dispose throws
             Me.aTimer.Enabled = False
+            Me.sScreen.Dispose()
 
         End Sub
 
