@@ -21,6 +21,10 @@ Public Class EditINPNew
 
     Private Sub loadTables()
         Dim i As Integer
+        ' The old pages are disposed with their grids, not only cleared, so their handles are freed.
+        For Each page As TabPage In New System.Collections.ArrayList(Me.OneDTabControl.TabPages)
+            page.Dispose()
+        Next
         Me.OneDTabControl.TabPages.Clear()
 
         ' x counts tab pages and i counts table names; they differ once a table is skipped. If
@@ -80,6 +84,9 @@ Public Class EditINPNew
 
         Next
 
+        For Each page As TabPage In New System.Collections.ArrayList(Me.TwoDTabControl.TabPages)
+            page.Dispose()
+        Next
         Me.TwoDTabControl.TabPages.Clear()
         x = -1
         For i = 0 To Me.npsOpt.namesOfTable2Ds.Count - 1  ' Relates to a single input dataview
@@ -133,6 +140,9 @@ Public Class EditINPNew
 
         Next
 
+        For Each page As TabPage In New System.Collections.ArrayList(Me.ThreeDTabControl.TabPages)
+            page.Dispose()
+        Next
         Me.ThreeDTabControl.TabPages.Clear()
         x = -1
         For i = 0 To Me.npsOpt.namesOfTable3Ds.Count - 1  ' Relates to a single input dataview
@@ -307,6 +317,7 @@ Public Class EditINPNew
             'Update the listbox
             CType(CType(Me.SetTabControl.TabPages(Me.SetTabControl.SelectedIndex).Controls(0), SplitContainer).Panel1.Controls.Item("setListBox"), ListBox).Items.Add(addForm.TextBox1.Text)
         End If
+        addForm.Dispose()
         ' Tables are rebuilt even after Cancel. loaded is cleared first so the rebuild does not
         ' write back into npsOpt.
         Me.loaded = False
