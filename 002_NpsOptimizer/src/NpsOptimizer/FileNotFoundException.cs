@@ -4,7 +4,7 @@ namespace NpsOptimizer
     {
         public string Message;
 
-        public FileNotFoundException(string fileName)
+        public FileNotFoundException(string fileName) : base("File Not Found: " + fileName)
         {
             // The prefix is added before storing, so Message always starts with "File Not Found:
             // ".

@@ -4,7 +4,7 @@ namespace NpsOptimizer
     {
         public string Message;
 
-        public InputFileErrorException(string msg)
+        public InputFileErrorException(string msg) : base(msg)
         {
             Message = msg;
         }

@@ -75,6 +75,8 @@ public class NpsOptTests
         var error = Assert.Throws<InputFileErrorException>(() => new NpsOpt(File(text)));
         Assert.Contains(message, error.ToString());
         Assert.Contains("line", error.ToString());
+        // A caller that catches it as a plain Exception reads the same text.
+        Assert.Equal(error.ToString(), ((System.Exception)error).Message);
     }
 
     [Fact]
@@ -82,6 +84,7 @@ public class NpsOptTests
     {
         var error = Assert.Throws<NpsOptimizer.FileNotFoundException>(() => new NpsOpt("/no/such/input.dat"));
         Assert.Equal("File Not Found: /no/such/input.dat", error.ToString());
+        Assert.Equal(error.ToString(), ((System.Exception)error).Message);
     }
 
     [Fact]
