@@ -18,9 +18,9 @@ internal unsafe partial class Module1
                 {
                     *(int*)((byte*)_Dest + 8) = *(int*)((byte*)_Last + 8);
                     *(int*)((byte*)_Dest + 12) = *(int*)((byte*)_Last + 12);
-                    // The handle at offset 16 is assigned through ctd rather than copied as raw
+                    // The handle at offset 16 is assigned through CopyAssignString rather than copied as raw
                     // bytes.
-                    ctd((std.ResourceHandle*)((byte*)_Dest + 16), (std.ResourceHandle*)((byte*)_Last + 16));
+                    CopyAssignString((std.ResourceHandle*)((byte*)_Dest + 16), (std.ResourceHandle*)((byte*)_Last + 16));
                     *(int*)((byte*)_Dest + 4) = *(int*)((byte*)_Last + 4);
                 }
             }
@@ -78,8 +78,8 @@ internal unsafe partial class Module1
 
     internal static std.ios_base* ApplyStreamFlags(std.ios_base* _Iosbase)
     {
-        // Passes 8192 and 12288 to cuv as the flag value and mask for this stream.
-        cuv(_Iosbase, 8192, 12288);
+        // Passes 8192 and 12288 to SetFlags as the flag value and mask for this stream.
+        SetFlags(_Iosbase, 8192, 12288);
         return _Iosbase;
     }
 
@@ -118,7 +118,7 @@ internal unsafe partial class Module1
     internal static void* DestroyComponent(datacomponent.DataComponent* component, uint flags)
     {
         std.ValueHolder* holder = (std.ValueHolder*)((byte*)component + 12);
-        ctc((std.ResourceHandle*)((byte*)holder + 4));
+        DestroyString((std.ResourceHandle*)((byte*)holder + 4));
         // Bit 0 of flags decides whether the component's memory is also freed. In either case the
         // handle at offset 16 (holder + 4) is released first.
         if ((flags & 1u) != 0u)
@@ -144,7 +144,7 @@ internal unsafe partial class Module1
 
     internal static std.NodeList.iterator* FinalizeIterator(std.NodeList.iterator* iterator)
     {
-        chn((std.NodeList.const_iterator*)iterator);
+        ZeroIterator((std.NodeList.const_iterator*)iterator);
         return iterator;
     }
 
@@ -180,7 +180,7 @@ internal unsafe partial class Module1
 
     internal static std.NfInfo* InitVectorFilled(std.NfInfo* vector, uint _Count, npsopt.NpsOptName* _Val)
     {
-        cdo(vector, _Count, _Val);
+        ConstructFilledVector(vector, _Count, _Val);
         return vector;
     }
 
@@ -207,11 +207,11 @@ internal unsafe partial class Module1
         if (vector != _Right)
         {
             uint rightCount = GetVectorSize(_Right);
-            // An empty source goes through cdr, and the buffer is neither copied into nor
+            // An empty source goes through ClearVector, and the buffer is neither copied into nor
             // allocated.
             if (rightCount == 0u)
             {
-                cdr(vector);
+                ClearVector(vector);
             }
             else
             {
@@ -228,12 +228,12 @@ internal unsafe partial class Module1
                 else if (rightCount <= GetVectorCapacity(vector))
                 {
                     // The source is longer than the live part but fits the capacity. The first
-                    // size() names overwrite the live slots, and the rest go through cnk into raw
+                    // size() names overwrite the live slots, and the rest go through CopyIntoSlots into raw
                     // slots past the old end. For example, with size 2 and a source of 5, split is
                     // rightFirst + 8 bytes.
                     npsopt.NpsOptName* split = (npsopt.NpsOptName*)((byte*)rightFirst + GetVectorSize(vector) * 4);
                     CopyRangeToDest(rightFirst, split, first);
-                    *(int*)((byte*)vector + 8) = (int)cnk(vector, split, (npsopt.NpsOptName*)*(int*)((byte*)_Right + 8), (npsopt.NpsOptName*)*(int*)((byte*)vector + 8));
+                    *(int*)((byte*)vector + 8) = (int)CopyIntoSlots(vector, split, (npsopt.NpsOptName*)*(int*)((byte*)_Right + 8), (npsopt.NpsOptName*)*(int*)((byte*)vector + 8));
                 }
                 else
                 {
@@ -247,7 +247,7 @@ internal unsafe partial class Module1
                     // because an empty source took the earlier branch.
                     if (ReserveVector(vector, GetVectorSize(_Right)))
                     {
-                        *(int*)((byte*)vector + 8) = (int)cnk(vector, (npsopt.NpsOptName*)*(int*)((byte*)_Right + 4), (npsopt.NpsOptName*)*(int*)((byte*)_Right + 8), (npsopt.NpsOptName*)*(int*)((byte*)vector + 4));
+                        *(int*)((byte*)vector + 8) = (int)CopyIntoSlots(vector, (npsopt.NpsOptName*)*(int*)((byte*)_Right + 4), (npsopt.NpsOptName*)*(int*)((byte*)_Right + 8), (npsopt.NpsOptName*)*(int*)((byte*)vector + 4));
                     }
                 }
             }
@@ -330,23 +330,23 @@ internal unsafe partial class Module1
 
     internal static std.MapContainer* InitMapHead(std.MapContainer* map)
     {
-        *(void**)((byte*)map + 4) = ceq(map);
+        *(void**)((byte*)map + 4) = AllocateHeadNode(map);
         *(int*)((byte*)map + 8) = 0;
         return map;
     }
 
     internal static void FreeMapHead(std.MapContainer* map)
     {
-        // cie runs while the head node is still allocated. The head is deleted only afterwards,
+        // EraseAll runs while the head node is still allocated. The head is deleted only afterwards,
         // and its slot is cleared so it is not freed twice.
-        cie(map);
+        EraseAll(map);
         delete(*(void**)((byte*)map + 4));
         *(int*)((byte*)map + 4) = 0;
     }
 
     internal static void DestroyPairValue(std.NjInfo* pair)
     {
-        ctc((std.ResourceHandle*)((byte*)pair + 4));
+        DestroyString((std.ResourceHandle*)((byte*)pair + 4));
     }
 
     internal static void ClearPairVector(std.NgInfo* pair)
@@ -366,7 +366,7 @@ internal unsafe partial class Module1
     {
         // The head node is a sentinel marked as nil by its flag byte, with its parent, left and
         // right links all pointing to itself. A count of 0 makes the tree empty.
-        std.LuNode._Node* head = but(list);
+        std.LuNode._Node* head = AllocateHeadNode(list);
         *(std.LuNode._Node**)((byte*)list + 4) = head;
         *((sbyte*)head + 21) = 1;
         *(std.LuNode._Node**)((byte*)head + 4) = head;
@@ -405,7 +405,7 @@ internal unsafe partial class Module1
     {
         // Same sentinel layout as the list head, but this node type keeps its nil flag at offset
         // 45.
-        std.CvNode._Node* head = amh(set);
+        std.CvNode._Node* head = AllocateHeadNode(set);
         *(std.CvNode._Node**)((byte*)set + 4) = head;
         *((sbyte*)head + 45) = 1;
         *(std.CvNode._Node**)((byte*)head + 4) = head;
@@ -432,7 +432,7 @@ internal unsafe partial class Module1
 
     internal static std.SetContainer* InitSetHeadNode(std.SetContainer* set, std.NodeRef* _Parg, std.NativeRecordN* _Al)
     {
-        std.NmTree._Node* head = cjj(set);
+        std.NmTree._Node* head = AllocateHeadNode(set);
         *(std.NmTree._Node**)((byte*)set + 4) = head;
         *((sbyte*)head + 45) = 1;
         *(std.NmTree._Node**)((byte*)head + 4) = head;
@@ -453,7 +453,7 @@ internal unsafe partial class Module1
     {
         // The lookup runs before the null check on the container. The check only guards the
         // iterator's owner field.
-        std.NmTree._Node* node = cfs(set, _Keyval);
+        std.NmTree._Node* node = LowerBound(set, _Keyval);
         *(int*)result = 0;
         *(std.NmTree._Node**)((byte*)result + 4) = node;
         if (set == null)
@@ -488,7 +488,7 @@ internal unsafe partial class Module1
     internal static std.TreeContainer* InitMapHeadNode(std.TreeContainer* map, std.SourceRef* _Parg, std.NativeRecordU* _Al)
     {
         // This map's node type keeps its nil flag at offset 33, not 45.
-        std.NtTree._Node* head = cjs(map);
+        std.NtTree._Node* head = AllocateHeadNode(map);
         *(std.NtTree._Node**)((byte*)map + 4) = head;
         *((sbyte*)head + 33) = 1;
         *(std.NtTree._Node**)((byte*)head + 4) = head;
@@ -507,7 +507,7 @@ internal unsafe partial class Module1
 
     internal static std.TreeContainer.iterator* FindMapEntry(std.TreeContainer* map, std.TreeContainer.iterator* result, npsopt.NpsOptName* _Keyval)
     {
-        std.NtTree._Node* node = cgi(map, _Keyval);
+        std.NtTree._Node* node = LowerBound(map, _Keyval);
         *(int*)result = 0;
         *(std.NtTree._Node**)((byte*)result + 4) = node;
         if (map == null)
@@ -525,7 +525,7 @@ internal unsafe partial class Module1
 
     internal static std.AbContainer* InitTreeHead(std.AbContainer* tree, std.AllocatorRef* _Parg, std.NodeBase* _Al)
     {
-        std.CwTree._Node* head = amq(tree);
+        std.CwTree._Node* head = AllocateHeadNode(tree);
         *(std.CwTree._Node**)((byte*)tree + 4) = head;
         *((sbyte*)head + 45) = 1;
         *(std.CwTree._Node**)((byte*)head + 4) = head;
@@ -542,7 +542,7 @@ internal unsafe partial class Module1
 
     internal static std.GqContainer* InitHashHead(std.GqContainer* container, std.SourceRef* _Parg, std.BufferTag* _Al)
     {
-        std.JhTree._Node* head = bim(container);
+        std.JhTree._Node* head = AllocateHeadNode(container);
         *(std.JhTree._Node**)((byte*)container + 4) = head;
         *((sbyte*)head + 45) = 1;
         *(std.JhTree._Node**)((byte*)head + 4) = head;
@@ -564,7 +564,7 @@ internal unsafe partial class Module1
 
     internal static std.NodeList* InitNameList(std.NodeList* list, std.SourceRef* _Parg, std.StateTag* _Al)
     {
-        std.CxTree._Node* head = ckd(list);
+        std.CxTree._Node* head = AllocateHeadNode(list);
         *(std.CxTree._Node**)((byte*)list + 4) = head;
         *((sbyte*)head + 21) = 1;
         *(std.CxTree._Node**)((byte*)head + 4) = head;
@@ -576,7 +576,7 @@ internal unsafe partial class Module1
 
     internal static std.NodeList.iterator* FindNameEntry(std.NodeList* list, std.NodeList.iterator* result, npsopt.NpsOptName* _Keyval)
     {
-        std.CxTree._Node* node = chf(list, _Keyval);
+        std.CxTree._Node* node = LowerBound(list, _Keyval);
         *(int*)result = 0;
         *(std.CxTree._Node**)((byte*)result + 4) = node;
         if (list == null)
@@ -649,7 +649,7 @@ internal unsafe partial class Module1
 
     internal static std.NodeList.const_iterator* FinalizeConstIterator(std.NodeList.const_iterator* iterator)
     {
-        chn(iterator);
+        ZeroIterator(iterator);
         return iterator;
     }
 
@@ -694,11 +694,11 @@ internal unsafe partial class Module1
         // larger request calls chr before any allocation.
         if (1073741823u < _Capacity)
         {
-            chr();
+            ThrowNameVectorTooLong();
         }
         // A new buffer starts empty, so first and last are equal and the end-of-storage pointer is
         // first + capacity * 4.
-        npsopt.NpsOptName* storage = cfd((std.NativeRecordK*)vector, _Capacity);
+        npsopt.NpsOptName* storage = AllocateNames((std.NativeRecordK*)vector, _Capacity);
         *(int*)((byte*)vector + 4) = (int)storage;
         *(int*)((byte*)vector + 8) = (int)storage;
         *(int*)((byte*)vector + 12) = (int)(npsopt.NpsOptName*)((byte*)storage + _Capacity * 4);
@@ -785,12 +785,12 @@ internal unsafe partial class Module1
             return false;
         }
         // Same 32-bit byte-size limit as ReserveVector, here for 4-byte Set pointers. A larger
-        // request calls chu.
+        // request calls ThrowSetVectorTooLong.
         if (1073741823u < _Capacity)
         {
-            chu();
+            ThrowSetVectorTooLong();
         }
-        datacomponent.Set** storage = chv((std.NativeRecordB*)list, _Capacity);
+        datacomponent.Set** storage = AllocateSetPointers((std.NativeRecordB*)list, _Capacity);
         *(int*)((byte*)list + 4) = (int)storage;
         *(int*)((byte*)list + 8) = (int)storage;
         *(int*)((byte*)list + 12) = (int)(datacomponent.Set**)((byte*)storage + _Capacity * 4);
@@ -880,8 +880,8 @@ internal unsafe partial class Module1
     internal static std.NgInfo* MakePairVectorEntry(std.NgInfo* pair, npsopt.NpsOptName* _Val1, std.NfInfo* _Val2)
     {
         *(int*)pair = *(int*)_Val1;
-        // The vector half is copy-constructed through cbc rather than copied byte for byte.
-        cbc((std.NfInfo*)((byte*)pair + 4), _Val2);
+        // The vector half is copy-constructed through ConstructVectorCopy rather than copied byte for byte.
+        ConstructVectorCopy((std.NfInfo*)((byte*)pair + 4), _Val2);
         return pair;
     }
 
@@ -901,7 +901,7 @@ internal unsafe partial class Module1
 
     internal static void FreeMapWithHead(std.MapContainer* map)
     {
-        cie(map);
+        EraseAll(map);
         delete(*(void**)((byte*)map + 4));
         *(int*)((byte*)map + 4) = 0;
     }
@@ -929,8 +929,8 @@ internal unsafe partial class Module1
     internal static std.NjInfo* MakeComponentValuePair(std.NjInfo* pair, datacomponent.ComponentType* _Val1, std.ResourceHandle* _Val2)
     {
         *(int*)pair = *(int*)_Val1;
-        // The handle half is copied through ctb rather than byte for byte.
-        ctb((std.ResourceHandle*)((byte*)pair + 4), _Val2);
+        // The handle half is copied through ConstructString rather than byte for byte.
+        ConstructString((std.ResourceHandle*)((byte*)pair + 4), _Val2);
         return pair;
     }
 

@@ -111,7 +111,7 @@ internal unsafe partial class Module1
         return *(uint*)((byte*)s + 24) > 15u ? (sbyte*)*(int*)((byte*)s + 4) : (sbyte*)s + 4;
     }
 
-    internal static void ctb(std.ResourceHandle* s)
+    internal static void ConstructString(std.ResourceHandle* s)
     {
         *(int*)s = 0;
         *(byte*)((byte*)s + 4) = 0;
@@ -119,13 +119,13 @@ internal unsafe partial class Module1
         *(int*)((byte*)s + 24) = 15;
     }
 
-    internal static void ctb(std.ResourceHandle* s, std.ResourceHandle* source)
+    internal static void ConstructString(std.ResourceHandle* s, std.ResourceHandle* source)
     {
-        ctb(s);
-        ctd(s, source);
+        ConstructString(s);
+        CopyAssignString(s, source);
     }
 
-    internal static void ctc(std.ResourceHandle* s)
+    internal static void DestroyString(std.ResourceHandle* s)
     {
         if (*(uint*)((byte*)s + 24) > 15u)
         {
@@ -136,7 +136,7 @@ internal unsafe partial class Module1
         *(int*)((byte*)s + 24) = 15;
     }
 
-    internal static void ctd(std.ResourceHandle* s, std.ResourceHandle* source)
+    internal static void CopyAssignString(std.ResourceHandle* s, std.ResourceHandle* source)
     {
         if (s != source)
         {
@@ -180,7 +180,7 @@ internal unsafe partial class Module1
     }
 
     /// <summary>String move: the two strings swap their contents.</summary>
-    internal static void cto(std.ResourceHandle* a, std.ResourceHandle* b)
+    internal static void SwapStrings(std.ResourceHandle* a, std.ResourceHandle* b)
     {
         for (int i = 4; i < 28; i += 4)
         {
@@ -191,7 +191,7 @@ internal unsafe partial class Module1
     }
 
     /// <summary>String iterator += off.</summary>
-    internal static void anr(std.af* iterator, int off)
+    internal static void AdvanceStringIterator(std.af* iterator, int off)
     {
         *(int*)((byte*)iterator + 4) += off;
     }
@@ -289,24 +289,24 @@ internal unsafe partial class Module1
         *(int*)((byte*)iterator + 4) = node;
     }
 
-    internal static void ant(std.AaContainer.const_iterator* it) { Increment(it, 45); }
-    internal static void ans(std.AaContainer.const_iterator* it) { Decrement(it, 45); }
-    internal static void anv(std.AbContainer.const_iterator* it) { Increment(it, 45); }
-    internal static void anu(std.AbContainer.const_iterator* it) { Decrement(it, 45); }
-    internal static void bhi(std.TreeBase.const_iterator* it) { Increment(it, 41); }
-    internal static void bfn(std.TreeMap.const_iterator* it) { Increment(it, 69); }
-    internal static void bfq(std.TreeMultiMap.const_iterator* it) { Increment(it, 69); }
-    internal static void bgb(std.TreeSet.const_iterator* it) { Increment(it, 41); }
-    internal static void bgm(std.TreeMultiSet.const_iterator* it) { Increment(it, 41); }
-    internal static void bgl(std.TreeMultiSet.const_iterator* it) { Decrement(it, 41); }
+    internal static void IncrementTreeIterator(std.AaContainer.const_iterator* it) { Increment(it, 45); }
+    internal static void DecrementTreeIterator(std.AaContainer.const_iterator* it) { Decrement(it, 45); }
+    internal static void IncrementTreeIterator(std.AbContainer.const_iterator* it) { Increment(it, 45); }
+    internal static void DecrementTreeIterator(std.AbContainer.const_iterator* it) { Decrement(it, 45); }
+    internal static void IncrementTreeIterator(std.TreeBase.const_iterator* it) { Increment(it, 41); }
+    internal static void IncrementTreeIterator(std.TreeMap.const_iterator* it) { Increment(it, 69); }
+    internal static void IncrementTreeIterator(std.TreeMultiMap.const_iterator* it) { Increment(it, 69); }
+    internal static void IncrementTreeIterator(std.TreeSet.const_iterator* it) { Increment(it, 41); }
+    internal static void IncrementTreeIterator(std.TreeMultiSet.const_iterator* it) { Increment(it, 41); }
+    internal static void DecrementTreeIterator(std.TreeMultiSet.const_iterator* it) { Decrement(it, 41); }
 
-    internal static void aog(std.TreeBase.const_iterator* it)
+    internal static void ZeroIterator(std.TreeBase.const_iterator* it)
     {
         *(int*)it = 0;
         *(int*)((byte*)it + 4) = 0;
     }
 
-    internal static void chn(std.NodeList.const_iterator* it)
+    internal static void ZeroIterator(std.NodeList.const_iterator* it)
     {
         *(int*)it = 0;
         *(int*)((byte*)it + 4) = 0;
@@ -323,16 +323,16 @@ internal unsafe partial class Module1
         return (int)node;
     }
 
-    internal static std.TreeNode._Node* ajx(std.TreeBase* tree) { return (std.TreeNode._Node*)NewNode(44); }
-    internal static std.TreeNodeBase._Node* bhm(std.TreeMap* tree) { return (std.TreeNodeBase._Node*)NewNode(72); }
-    internal static std.CvNode._Node* amh(std.AaContainer* tree) { return (std.CvNode._Node*)NewNode(48); }
-    internal static std.CwTree._Node* amq(std.AbContainer* tree) { return (std.CwTree._Node*)NewNode(48); }
-    internal static std.JhTree._Node* bim(std.GqContainer* tree) { return (std.JhTree._Node*)NewNode(48); }
-    internal static std.LuNode._Node* but(std.LhContainer* tree) { return (std.LuNode._Node*)NewNode(24); }
-    internal static std.NmTree._Node* cjj(std.SetContainer* tree) { return (std.NmTree._Node*)NewNode(48); }
-    internal static std.NtTree._Node* cjs(std.TreeContainer* tree) { return (std.NtTree._Node*)NewNode(36); }
-    internal static std.CxTree._Node* ckd(std.NodeList* tree) { return (std.CxTree._Node*)NewNode(24); }
-    internal static void* ceq(std.MapContainer* tree) { return (void*)NewNode(36); }
+    internal static std.TreeNode._Node* AllocateHeadNode(std.TreeBase* tree) { return (std.TreeNode._Node*)NewNode(44); }
+    internal static std.TreeNodeBase._Node* AllocateHeadNode(std.TreeMap* tree) { return (std.TreeNodeBase._Node*)NewNode(72); }
+    internal static std.CvNode._Node* AllocateHeadNode(std.AaContainer* tree) { return (std.CvNode._Node*)NewNode(48); }
+    internal static std.CwTree._Node* AllocateHeadNode(std.AbContainer* tree) { return (std.CwTree._Node*)NewNode(48); }
+    internal static std.JhTree._Node* AllocateHeadNode(std.GqContainer* tree) { return (std.JhTree._Node*)NewNode(48); }
+    internal static std.LuNode._Node* AllocateHeadNode(std.LhContainer* tree) { return (std.LuNode._Node*)NewNode(24); }
+    internal static std.NmTree._Node* AllocateHeadNode(std.SetContainer* tree) { return (std.NmTree._Node*)NewNode(48); }
+    internal static std.NtTree._Node* AllocateHeadNode(std.TreeContainer* tree) { return (std.NtTree._Node*)NewNode(36); }
+    internal static std.CxTree._Node* AllocateHeadNode(std.NodeList* tree) { return (std.CxTree._Node*)NewNode(24); }
+    internal static void* AllocateHeadNode(std.MapContainer* tree) { return (void*)NewNode(36); }
 
     /// <summary>Lower bound: the first node whose key is not less than the key, else the head.</summary>
     private static int LowerBound(void* tree, int nil, Func<int, bool> keyIsLess)
@@ -355,29 +355,29 @@ internal unsafe partial class Module1
         return result;
     }
 
-    internal static std.TreeNode._Node* bdg(std.TreeBase* tree, std.ResourceHandle* key)
+    internal static std.TreeNode._Node* LowerBound(std.TreeBase* tree, std.ResourceHandle* key)
     {
         return (std.TreeNode._Node*)LowerBound(tree, 41, k => CompareStrings((std.ResourceHandle*)k, key) < 0);
     }
 
-    internal static std.TreeNodeBase._Node* bdo(std.TreeMap* tree, std.ResourceHandle* key)
+    internal static std.TreeNodeBase._Node* LowerBound(std.TreeMap* tree, std.ResourceHandle* key)
     {
         return (std.TreeNodeBase._Node*)LowerBound(tree, 69, k => CompareStrings((std.ResourceHandle*)k, key) < 0);
     }
 
-    internal static std.NmTree._Node* cfs(std.SetContainer* tree, datacomponent.ComponentType* key)
+    internal static std.NmTree._Node* LowerBound(std.SetContainer* tree, datacomponent.ComponentType* key)
     {
         int value = *(int*)key;
         return (std.NmTree._Node*)LowerBound(tree, 45, k => *(int*)k < value);
     }
 
-    internal static std.NtTree._Node* cgi(std.TreeContainer* tree, npsopt.NpsOptName* key)
+    internal static std.NtTree._Node* LowerBound(std.TreeContainer* tree, npsopt.NpsOptName* key)
     {
         int value = *(int*)key;
         return (std.NtTree._Node*)LowerBound(tree, 33, k => *(int*)k < value);
     }
 
-    internal static std.CxTree._Node* chf(std.NodeList* tree, npsopt.NpsOptName* key)
+    internal static std.CxTree._Node* LowerBound(std.NodeList* tree, npsopt.NpsOptName* key)
     {
         int value = *(int*)key;
         return (std.CxTree._Node*)LowerBound(tree, 21, k => *(int*)k < value);
@@ -500,11 +500,11 @@ internal unsafe partial class Module1
     {
         for (int i = 0; i < strings; i++)
         {
-            ctc((std.ResourceHandle*)(value + 28 * i));
+            DestroyString((std.ResourceHandle*)(value + 28 * i));
         }
     }
 
-    internal static void cie(std.MapContainer* map)
+    internal static void EraseAll(std.MapContainer* map)
     {
         EraseAll(map, 33, value => ClearPairVector((std.NgInfo*)value));
     }
@@ -519,7 +519,7 @@ internal unsafe partial class Module1
         *((sbyte*)node + nil - 1) = *((sbyte*)source + nil - 1);
         for (int i = 0; i < strings; i++)
         {
-            ctb((std.ResourceHandle*)(node + 12 + 28 * i), (std.ResourceHandle*)(source + 12 + 28 * i));
+            ConstructString((std.ResourceHandle*)(node + 12 + 28 * i), (std.ResourceHandle*)(source + 12 + 28 * i));
         }
         *(int*)(node + 4) = parent;
         *(int*)node = CloneNodes(*(int*)source, node, head, nil, size, strings);
@@ -543,10 +543,10 @@ internal unsafe partial class Module1
         *(int*)((byte*)tree + 8) = *(int*)((byte*)source + 8);
     }
 
-    internal static void arb(std.Table1DCopy* values, std.Table1DCopy* source) { AssignTree(values, source, 69, 72, 2); }
-    internal static void asf(std.Table2DCopy* values, std.Table2DCopy* source) { AssignTree(values, source, 69, 72, 2); }
-    internal static void asv(std.Table3DCopy* values, std.Table3DCopy* source) { AssignTree(values, source, 69, 72, 2); }
-    internal static void arp(std.CopyBlock* values, std.CopyBlock* source) { AssignTree(values, source, 41, 44, 1); }
+    internal static void AssignValues(std.Table1DCopy* values, std.Table1DCopy* source) { AssignTree(values, source, 69, 72, 2); }
+    internal static void AssignValues(std.Table2DCopy* values, std.Table2DCopy* source) { AssignTree(values, source, 69, 72, 2); }
+    internal static void AssignValues(std.Table3DCopy* values, std.Table3DCopy* source) { AssignTree(values, source, 69, 72, 2); }
+    internal static void AssignValues(std.CopyBlock* values, std.CopyBlock* source) { AssignTree(values, source, 41, 44, 1); }
 
     /// <summary>Destroys a map of string pairs and frees its head.</summary>
     internal static void DestroyValueMap(std.TreeMap* values)
@@ -556,15 +556,15 @@ internal unsafe partial class Module1
         *(int*)((byte*)values + 4) = 0;
     }
 
-    internal static void ash(datacomponent.Table2D* table)
+    internal static void DestroyTable2D(datacomponent.Table2D* table)
     {
         DestroyValueMap((std.TreeMap*)((byte*)table + 60));
-        ctc((std.ResourceHandle*)((byte*)table + 16));
+        DestroyString((std.ResourceHandle*)((byte*)table + 16));
     }
 
     // ---- vectors: +4 first, +8 last, +12 end
 
-    internal static void cdo(std.NfInfo* vector, uint count, npsopt.NpsOptName* value)
+    internal static void ConstructFilledVector(std.NfInfo* vector, uint count, npsopt.NpsOptName* value)
     {
         if (ReserveVector(vector, count))
         {
@@ -577,20 +577,20 @@ internal unsafe partial class Module1
         }
     }
 
-    internal static void cbc(std.NfInfo* vector, std.NfInfo* source)
+    internal static void ConstructVectorCopy(std.NfInfo* vector, std.NfInfo* source)
     {
         if (ReserveVector(vector, GetVectorSize(source)))
         {
-            *(int*)((byte*)vector + 8) = (int)cnk(vector, (npsopt.NpsOptName*)*(int*)((byte*)source + 4), (npsopt.NpsOptName*)*(int*)((byte*)source + 8), (npsopt.NpsOptName*)*(int*)((byte*)vector + 4));
+            *(int*)((byte*)vector + 8) = (int)CopyIntoSlots(vector, (npsopt.NpsOptName*)*(int*)((byte*)source + 4), (npsopt.NpsOptName*)*(int*)((byte*)source + 8), (npsopt.NpsOptName*)*(int*)((byte*)vector + 4));
         }
     }
 
-    internal static void cdr(std.NfInfo* vector)
+    internal static void ClearVector(std.NfInfo* vector)
     {
         *(int*)((byte*)vector + 8) = *(int*)((byte*)vector + 4);
     }
 
-    internal static npsopt.NpsOptName* cnk(std.NfInfo* vector, npsopt.NpsOptName* first, npsopt.NpsOptName* last, npsopt.NpsOptName* dest)
+    internal static npsopt.NpsOptName* CopyIntoSlots(std.NfInfo* vector, npsopt.NpsOptName* first, npsopt.NpsOptName* last, npsopt.NpsOptName* dest)
     {
         return CopyRangeToDest(first, last, dest);
     }
@@ -605,28 +605,28 @@ internal unsafe partial class Module1
         return dest;
     }
 
-    internal static npsopt.NpsOptName* cfd(std.NativeRecordK* allocator, uint count)
+    internal static npsopt.NpsOptName* AllocateNames(std.NativeRecordK* allocator, uint count)
     {
         return (npsopt.NpsOptName*)@new(count * 4);
     }
 
-    internal static void chr()
+    internal static void ThrowNameVectorTooLong()
     {
         throw new InvalidOperationException("vector<T> too long");
     }
 
-    internal static datacomponent.Set** chv(std.NativeRecordB* allocator, uint count)
+    internal static datacomponent.Set** AllocateSetPointers(std.NativeRecordB* allocator, uint count)
     {
         return (datacomponent.Set**)@new(count * 4);
     }
 
-    internal static void chu()
+    internal static void ThrowSetVectorTooLong()
     {
         throw new InvalidOperationException("vector<T> too long");
     }
 
     /// <summary>setf: the format flags (at +16) take flags under mask; the old flags return.</summary>
-    internal static int cuv(std.ios_base* ios, int flags, int mask)
+    internal static int SetFlags(std.ios_base* ios, int flags, int mask)
     {
         int old = *(int*)((byte*)ios + 16);
         *(int*)((byte*)ios + 16) = (old & ~mask) | (flags & mask);

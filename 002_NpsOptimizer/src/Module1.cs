@@ -22,7 +22,7 @@ internal partial class Module1
 
     internal static unsafe std.StringBuffer* ConstructAtOffset(std.StringBuffer* self, int _Off)
     {
-        anr((std.af*)self, _Off);
+        AdvanceStringIterator((std.af*)self, _Off);
         return self;
     }
 
@@ -53,13 +53,13 @@ internal partial class Module1
 
     internal static unsafe std.AaContainer.const_iterator* AdvanceConstIterator(std.AaContainer.const_iterator* self)
     {
-        ant(self);
+        IncrementTreeIterator(self);
         return self;
     }
 
     internal static unsafe std.AaContainer.const_iterator* DecrementConstIterator(std.AaContainer.const_iterator* self)
     {
-        ans(self);
+        DecrementTreeIterator(self);
         return self;
     }
 
@@ -90,13 +90,13 @@ internal partial class Module1
 
     internal static unsafe std.AbContainer.const_iterator* AdvanceNodeListIterator(std.AbContainer.const_iterator* self)
     {
-        anv(self);
+        IncrementTreeIterator(self);
         return self;
     }
 
     internal static unsafe std.AbContainer.const_iterator* DecrementNodeListIterator(std.AbContainer.const_iterator* self)
     {
-        anu(self);
+        DecrementTreeIterator(self);
         return self;
     }
 
@@ -134,12 +134,12 @@ internal partial class Module1
 
     internal static unsafe void DestroyNodeValue(std.TreeOwner* self, std.TreeNode._Node* _Ptr)
     {
-        ctc((std.ResourceHandle*)((nint)_Ptr + 12));
+        DestroyString((std.ResourceHandle*)((nint)_Ptr + 12));
     }
 
     internal static unsafe std.TreeBase.iterator* ConvertTreeIterator(std.TreeBase.iterator* self)
     {
-        aog((std.TreeBase.const_iterator*)self);
+        ZeroIterator((std.TreeBase.const_iterator*)self);
         return self;
     }
 
@@ -194,7 +194,7 @@ internal partial class Module1
 
     internal static unsafe std.TreeBase.const_iterator* ClearTreeConstIterator(std.TreeBase.const_iterator* self)
     {
-        aog(self);
+        ZeroIterator(self);
         return self;
     }
 
@@ -213,7 +213,7 @@ internal partial class Module1
         {
             do
             {
-                ctc(ptr);
+                DestroyString(ptr);
                 ptr = (std.ResourceHandle*)((nint)ptr + 28);
             } while (ptr != _Last);
         }
@@ -228,7 +228,7 @@ internal partial class Module1
         {
             do
             {
-                ctd(ptr, _Val);
+                CopyAssignString(ptr, _Val);
                 ptr = (std.ResourceHandle*)((nint)ptr + 28);
             } while (ptr != _Last);
         }
@@ -257,7 +257,7 @@ internal partial class Module1
                 // Steps back one element before moving, because the last pointer is one past the
                 // final element.
                 current = (std.ResourceHandle*)((nint)current - 28);
-                cto((std.ResourceHandle*)(offset + (nint)current), current);
+                SwapStrings((std.ResourceHandle*)(offset + (nint)current), current);
             } while (current != _First);
         }
         return result;
@@ -286,12 +286,12 @@ internal partial class Module1
 
     internal static unsafe void DestroyNodeValueAt(std.TreeNode._Node* _Ptr)
     {
-        ctc((std.ResourceHandle*)((nint)_Ptr + 12));
+        DestroyString((std.ResourceHandle*)((nint)_Ptr + 12));
     }
 
     internal static unsafe void* DestroyAndFreeNode(std.TreeNode._Node* self, uint flags)
     {
-        ctc((std.ResourceHandle*)((nint)self + 12));
+        DestroyString((std.ResourceHandle*)((nint)self + 12));
         // Bit 0 of flags chooses whether the node memory is also freed after its value is
         // destroyed. The value at offset 12 is always destroyed.
         if ((flags & 1U) != 0)
@@ -303,7 +303,7 @@ internal partial class Module1
 
     internal static unsafe void DestroyNodeValueOnly(std.TreeNode._Node* self)
     {
-        ctc((std.ResourceHandle*)((nint)self + 12));
+        DestroyString((std.ResourceHandle*)((nint)self + 12));
     }
 
     internal static unsafe sbyte* GetStringBufferData(std.StringBuffer* _It)
@@ -345,7 +345,7 @@ internal partial class Module1
         {
             do
             {
-                ctc(_First);
+                DestroyString(_First);
                 _First = (std.ResourceHandle*)((nint)_First + 28);
             } while (_First != _Last);
         }
@@ -362,7 +362,7 @@ internal partial class Module1
         {
             do
             {
-                ctd(_First, _Val);
+                CopyAssignString(_First, _Val);
                 _First = (std.ResourceHandle*)((nint)_First + 28);
             } while (_First != _Last);
         }
@@ -409,7 +409,7 @@ internal partial class Module1
             do
             {
                 current = (std.ResourceHandle*)((nint)current - 28);
-                cto((std.ResourceHandle*)(offset + (nint)current), current);
+                SwapStrings((std.ResourceHandle*)(offset + (nint)current), current);
             } while (current != _First);
         }
 
@@ -422,7 +422,7 @@ internal partial class Module1
         var ptr2 = (void*)_Ptr;
         ptr = _Ptr;
         var flag = false;
-        // The flag records that construction finished. If ctb throws, the finally block releases
+        // The flag records that construction finished. If ConstructString throws, the finally block releases
         // the storage through the two-argument delete.
         try
         {
@@ -430,7 +430,7 @@ internal partial class Module1
             // released.
             if (_Ptr != null)
             {
-                ctb(_Ptr, _Val);
+                ConstructString(_Ptr, _Val);
             }
 
             flag = true;
@@ -446,7 +446,7 @@ internal partial class Module1
 
     internal static unsafe void DestroyElementAt(std.EmptyTag* self, std.ResourceHandle* _Ptr)
     {
-        ctc(_Ptr);
+        DestroyString(_Ptr);
     }
 
     internal static unsafe sbyte* GetStringBufferDataTagged(std.StringBuffer* _It, std._Different_checked_iterator_base_type_tag __unnamed001)
@@ -492,7 +492,7 @@ internal partial class Module1
                 // is the position of the first element moved.
                 _Last = (std.ResourceHandle*)((nint)_Last - 28);
                 _Dest = (std.ResourceHandle*)((nint)_Dest - 28);
-                cto(_Dest, _Last);
+                SwapStrings(_Dest, _Last);
             } while (_Last != _First);
         }
 
@@ -510,7 +510,7 @@ internal partial class Module1
         {
             if (_Ptr != null)
             {
-                ctb(_Ptr, _Val);
+                ConstructString(_Ptr, _Val);
             }
 
             flag = true;
@@ -526,12 +526,12 @@ internal partial class Module1
 
     internal static unsafe void DestroyElementValue(std.ResourceHandle* _Ptr)
     {
-        ctc(_Ptr);
+        DestroyString(_Ptr);
     }
 
     internal static unsafe void* DestroyAndFreeElement(std.ResourceHandle* self, uint flags)
     {
-        ctc(self);
+        DestroyString(self);
         // The element value is always destroyed. The memory is freed only when bit 0 is set.
         if ((flags & 1U) != 0)
         {
@@ -555,7 +555,7 @@ internal partial class Module1
 
     internal static unsafe void MoveElementValue(std.ResourceHandle* _Left, std.ResourceHandle* _Right)
     {
-        cto(_Left, _Right);
+        SwapStrings(_Left, _Right);
     }
 
     internal static unsafe std.ResourceHandle* GetVectorDataPointer(std.VectorBase* self)
@@ -612,30 +612,30 @@ internal partial class Module1
     internal static unsafe void DestroyDataComponentSet(datacomponent.DataComponent* self)
     {
         var ptr = (std.ValueHolder*)((nint)self + 12);
-        ctc((std.ResourceHandle*)((nint)ptr + 4));
+        DestroyString((std.ResourceHandle*)((nint)ptr + 4));
     }
 
     internal static unsafe void DestroyValueHolder(std.ValueHolder* self)
     {
-        ctc((std.ResourceHandle*)((nint)self + 4));
+        DestroyString((std.ResourceHandle*)((nint)self + 4));
     }
 
     internal static unsafe std.ValueHolder* CopyValueHolder(std.ValueHolder* self, std.ValueHolder* source)
     {
         *(int*)self = *(int*)source;
-        ctd((std.ResourceHandle*)((nint)self + 4), (std.ResourceHandle*)((nint)source + 4));
+        CopyAssignString((std.ResourceHandle*)((nint)self + 4), (std.ResourceHandle*)((nint)source + 4));
         return self;
     }
 
     internal static unsafe datacomponent.SetOnSet* CopySetOnSetFrom(datacomponent.SetOnSet* self, datacomponent.SetOnSet* fromSOS)
     {
-        // Self-assignment is skipped, so arp never copies a block onto itself.
+        // Self-assignment is skipped, so AssignValues never copies a block onto itself.
         if (self != fromSOS)
         {
             *(int*)((nint)self + 52) = *(int*)((nint)fromSOS + 52);
             *(int*)((nint)self + 56) = *(int*)((nint)fromSOS + 56);
             *(int*)((nint)self + 60) = *(int*)((nint)fromSOS + 60);
-            arp((std.CopyBlock*)((nint)self + 64), (std.CopyBlock*)((nint)fromSOS + 64));
+            AssignValues((std.CopyBlock*)((nint)self + 64), (std.CopyBlock*)((nint)fromSOS + 64));
         }
 
         return self;
@@ -648,7 +648,7 @@ internal partial class Module1
         {
             *(int*)((nint)self + 44) = *(int*)((nint)fromTab + 44);
             *(int*)((nint)self + 48) = *(int*)((nint)fromTab + 48);
-            arb((std.Table1DCopy*)((nint)self + 52), (std.Table1DCopy*)((nint)fromTab + 52));
+            AssignValues((std.Table1DCopy*)((nint)self + 52), (std.Table1DCopy*)((nint)fromTab + 52));
         }
 
         return self;
@@ -663,7 +663,7 @@ internal partial class Module1
             *(int*)((nint)self + 48) = *(int*)((nint)fromTab + 48);
             *(int*)((nint)self + 52) = *(int*)((nint)fromTab + 52);
             *(int*)((nint)self + 56) = *(int*)((nint)fromTab + 56);
-            asf((std.Table2DCopy*)((nint)self + 60), (std.Table2DCopy*)((nint)fromTab + 60));
+            AssignValues((std.Table2DCopy*)((nint)self + 60), (std.Table2DCopy*)((nint)fromTab + 60));
         }
 
         return self;
@@ -681,7 +681,7 @@ internal partial class Module1
             *(int*)((nint)self + 56) = *(int*)((nint)fromTab + 56);
             *(int*)((nint)self + 60) = *(int*)((nint)fromTab + 60);
             *(int*)((nint)self + 64) = *(int*)((nint)fromTab + 64);
-            asv((std.Table3DCopy*)((nint)self + 68), (std.Table3DCopy*)((nint)fromTab + 68));
+            AssignValues((std.Table3DCopy*)((nint)self + 68), (std.Table3DCopy*)((nint)fromTab + 68));
         }
 
         return self;
@@ -689,7 +689,7 @@ internal partial class Module1
 
     internal static unsafe void* DestroyAndFreeTable2D(datacomponent.Table2D* self, uint flags)
     {
-        ash(self);
+        DestroyTable2D(self);
         // The table is always torn down through ash. Its memory is freed only when bit 0 of flags
         // is set.
         if ((flags & 1U) != 0)
@@ -703,7 +703,7 @@ internal partial class Module1
     internal static unsafe std.ValueHolder* InitValueHolder(std.ValueHolder* self)
     {
         *(int*)self = 0;
-        ctb((std.ResourceHandle*)((nint)self + 4));
+        ConstructString((std.ResourceHandle*)((nint)self + 4));
         return self;
     }
 
@@ -751,7 +751,7 @@ internal partial class Module1
 
     internal static unsafe std.TreeMap.iterator* AdvanceTreeMapIterator(std.TreeMap.iterator* self)
     {
-        bfn((std.TreeMap.const_iterator*)self);
+        IncrementTreeIterator((std.TreeMap.const_iterator*)self);
         return self;
     }
 
@@ -779,7 +779,7 @@ internal partial class Module1
 
     internal static unsafe std.TreeMultiMap.iterator* AdvanceTreeMultiMapIterator(std.TreeMultiMap.iterator* self)
     {
-        bfq((std.TreeMultiMap.const_iterator*)self);
+        IncrementTreeIterator((std.TreeMultiMap.const_iterator*)self);
         return self;
     }
 
@@ -879,7 +879,7 @@ internal partial class Module1
 
     internal static unsafe std.TreeSet.iterator* AdvanceTreeSetIterator(std.TreeSet.iterator* self)
     {
-        bgb((std.TreeSet.const_iterator*)self);
+        IncrementTreeIterator((std.TreeSet.const_iterator*)self);
         return self;
     }
 
@@ -991,13 +991,13 @@ internal partial class Module1
 
     internal static unsafe std.TreeMultiSet.iterator* AdvanceTreeMultiSetIterator(std.TreeMultiSet.iterator* self)
     {
-        bgm((std.TreeMultiSet.const_iterator*)self);
+        IncrementTreeIterator((std.TreeMultiSet.const_iterator*)self);
         return self;
     }
 
     internal static unsafe std.TreeMultiSet.iterator* RetreatTreeMultiSetIterator(std.TreeMultiSet.iterator* self)
     {
-        bgl((std.TreeMultiSet.const_iterator*)self);
+        DecrementTreeIterator((std.TreeMultiSet.const_iterator*)self);
         return self;
     }
 
@@ -1099,17 +1099,17 @@ internal partial class Module1
 
     internal static unsafe void DestroyHfValue(std.HfValue* self)
     {
-        ctc((std.ResourceHandle*)self);
+        DestroyString((std.ResourceHandle*)self);
     }
 
     internal static unsafe void DestroyHiValue(std.HiValue* self)
     {
-        ctc((std.ResourceHandle*)self);
+        DestroyString((std.ResourceHandle*)self);
     }
 
     internal static unsafe void DestroyHlValue(std.HlInfo* self)
     {
-        ctc((std.ResourceHandle*)((nint)self + 4));
+        DestroyString((std.ResourceHandle*)((nint)self + 4));
     }
 
     internal static unsafe std.ResourceHandle* GetNodeValuePointer(std.TreeNode._Node* _Pnode)
@@ -1122,7 +1122,7 @@ internal partial class Module1
         var allocator = *_Parg;
         // The new head node is a sentinel. Its left, parent and right links all point to itself,
         // its flag at offset 41 is set, and the element count starts at zero.
-        var head = ajx(self);
+        var head = AllocateHeadNode(self);
         *(int*)((nint)self + 4) = (int)head;
         *(sbyte*)((nint)head + 41) = 1;
         *(int*)((nint)head + 4) = (int)head;
@@ -1134,7 +1134,7 @@ internal partial class Module1
 
     internal static unsafe std.TreeBase.iterator* FindTreeIterator(std.TreeBase* self, std.TreeBase.iterator* result, std.ResourceHandle* _Keyval)
     {
-        var node = bdg(self, _Keyval);
+        var node = LowerBound(self, _Keyval);
         *(int*)result = 0;
         *(int*)((nint)result + 4) = (int)node;
         // The lookup runs before the null check, so self is passed to the lookup even when it is
@@ -1155,7 +1155,7 @@ internal partial class Module1
 
     internal static unsafe std.TreeBase.iterator* AdvanceTreeIterator(std.TreeBase.iterator* self)
     {
-        bhi((std.TreeBase.const_iterator*)self);
+        IncrementTreeIterator((std.TreeBase.const_iterator*)self);
         return self;
     }
 
@@ -1208,7 +1208,7 @@ internal partial class Module1
         var allocator = *_Parg;
         // The same empty-tree setup as InitTreeBase, except that this node layout keeps its flag
         // at offset 69.
-        var head = bhm(self);
+        var head = AllocateHeadNode(self);
         *(int*)((nint)self + 4) = (int)head;
         *(sbyte*)((nint)head + 69) = 1;
         *(int*)((nint)head + 4) = (int)head;
@@ -1220,7 +1220,7 @@ internal partial class Module1
 
     internal static unsafe std.TreeMap.iterator* FindTreeMapIterator(std.TreeMap* self, std.TreeMap.iterator* result, std.ResourceHandle* _Keyval)
     {
-        var node = bdo(self, _Keyval);
+        var node = LowerBound(self, _Keyval);
         *(int*)result = 0;
         *(int*)((nint)result + 4) = (int)node;
         // As in the tree lookup, the search runs before the null check on self.

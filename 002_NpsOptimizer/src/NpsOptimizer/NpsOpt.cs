@@ -73,7 +73,7 @@ namespace NpsOptimizer
             if (findMember(s, member) == 0)
             {
                 int node = Module1.NewNode(44);
-                Module1.ctb((std.ResourceHandle*)(node + 12));
+                Module1.ConstructString((std.ResourceHandle*)(node + 12));
                 Module1.AssignString((std.ResourceHandle*)(node + 12), member);
                 Module1.InsertNode(members(s), 41, node);
                 s->numberOfMembers++;
@@ -360,7 +360,7 @@ namespace NpsOptimizer
         {
             int c = Module1.NewNode(size);
             *(int*)(c + 12) = type;
-            Module1.ctb((std.ResourceHandle*)(c + 16));
+            Module1.ConstructString((std.ResourceHandle*)(c + 16));
             Module1.AssignString((std.ResourceHandle*)(c + 16), name);
             return c;
         }
@@ -436,13 +436,13 @@ namespace NpsOptimizer
         private static int findMember(datacomponent.Set* s, string member)
         {
             std.ResourceHandle key;
-            Module1.ctb(&key);
+            Module1.ConstructString(&key);
             Module1.AssignString(&key, member);
             std.TreeBase.iterator found;
             Module1.FindTreeIterator(members(s), &found, &key);
             int node = *(int*)((byte*)&found + 4);
             bool match = node != *(int*)((byte*)members(s) + 4) && Module1.CompareStrings((std.ResourceHandle*)(node + 12), &key) == 0;
-            Module1.ctc(&key);
+            Module1.DestroyString(&key);
             return match ? node : 0;
         }
 
@@ -450,13 +450,13 @@ namespace NpsOptimizer
         private static int findValue(std.TreeMap* values, string text)
         {
             std.ResourceHandle key;
-            Module1.ctb(&key);
+            Module1.ConstructString(&key);
             Module1.AssignString(&key, text);
             std.TreeMap.iterator found;
             Module1.FindTreeMapIterator(values, &found, &key);
             int node = *(int*)((byte*)&found + 4);
             bool match = node != *(int*)((byte*)values + 4) && Module1.CompareStrings((std.ResourceHandle*)(node + 12), &key) == 0;
-            Module1.ctc(&key);
+            Module1.DestroyString(&key);
             return match ? node : 0;
         }
 
@@ -474,9 +474,9 @@ namespace NpsOptimizer
             if (node == 0)
             {
                 node = Module1.NewNode(72);
-                Module1.ctb((std.ResourceHandle*)(node + 12));
+                Module1.ConstructString((std.ResourceHandle*)(node + 12));
                 Module1.AssignString((std.ResourceHandle*)(node + 12), text);
-                Module1.ctb((std.ResourceHandle*)(node + 40));
+                Module1.ConstructString((std.ResourceHandle*)(node + 40));
                 Module1.InsertNode(values, 69, node);
             }
             Module1.AssignString((std.ResourceHandle*)(node + 40), value);

@@ -8,7 +8,7 @@ public unsafe class RuntimeTests
         var block = (std.ResourceHandle*)Module1.@new((uint)(28 * count));
         for (int i = 0; i < count; i++)
         {
-            Module1.ctb(At(block, i));
+            Module1.ConstructString(At(block, i));
         }
         return block;
     }
