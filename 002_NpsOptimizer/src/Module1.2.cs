@@ -128,27 +128,27 @@ internal unsafe partial class Module1
         return (void*)component;
     }
 
-    internal static std.NodeList.iterator* InitBeginIterator(std.NodeList* list, std.NodeList.iterator* result)
+    internal static std.NameComponentMap.iterator* InitBeginIterator(std.NameComponentMap* list, std.NameComponentMap.iterator* result)
     {
         *(int*)((byte*)result + 4) = *(int*)((byte*)list + 4);
-        *(std.NodeList**)result = list;
+        *(std.NameComponentMap**)result = list;
         return result;
     }
 
-    internal static std.NodeList.iterator* ResetIterator(std.NodeList.iterator* iterator)
+    internal static std.NameComponentMap.iterator* ResetIterator(std.NameComponentMap.iterator* iterator)
     {
         *(int*)iterator = 0;
         *(int*)((byte*)iterator + 4) = 0;
         return iterator;
     }
 
-    internal static std.NodeList.iterator* FinalizeIterator(std.NodeList.iterator* iterator)
+    internal static std.NameComponentMap.iterator* FinalizeIterator(std.NameComponentMap.iterator* iterator)
     {
-        ZeroIterator((std.NodeList.const_iterator*)iterator);
+        ZeroIterator((std.NameComponentMap.const_iterator*)iterator);
         return iterator;
     }
 
-    internal static bool IterEquals(std.NodeList.const_iterator* iterator, std.NodeList.const_iterator* _Right)
+    internal static bool IterEquals(std.NameComponentMap.const_iterator* iterator, std.NameComponentMap.const_iterator* _Right)
     {
         int container = *(int*)iterator;
         // Iterators can only be compared when both belong to the same non-null container.
@@ -160,7 +160,7 @@ internal unsafe partial class Module1
         return *(int*)((byte*)iterator + 4) == *(int*)((byte*)_Right + 4);
     }
 
-    internal static bool IterNotEquals(std.NodeList.const_iterator* iterator, std.NodeList.const_iterator* _Right)
+    internal static bool IterNotEquals(std.NameComponentMap.const_iterator* iterator, std.NameComponentMap.const_iterator* _Right)
     {
         int container = *(int*)iterator;
         if (container == 0 || container != *(int*)_Right)
@@ -170,7 +170,7 @@ internal unsafe partial class Module1
         return *(int*)((byte*)iterator + 4) != *(int*)((byte*)_Right + 4);
     }
 
-    internal static std.NfInfo* InitEmptyVector(std.NfInfo* vector)
+    internal static std.NameVector* InitEmptyVector(std.NameVector* vector)
     {
         *(int*)((byte*)vector + 4) = 0;
         *(int*)((byte*)vector + 8) = 0;
@@ -178,13 +178,13 @@ internal unsafe partial class Module1
         return vector;
     }
 
-    internal static std.NfInfo* InitVectorFilled(std.NfInfo* vector, uint _Count, npsopt.NpsOptName* _Val)
+    internal static std.NameVector* InitVectorFilled(std.NameVector* vector, uint _Count, npsopt.NpsOptName* _Val)
     {
         ConstructFilledVector(vector, _Count, _Val);
         return vector;
     }
 
-    internal static void ReleaseVectorStorage(std.NfInfo* vector)
+    internal static void ReleaseVectorStorage(std.NameVector* vector)
     {
         // Releasing storage also zeroes first, last and end, so a later size or capacity call
         // reads 0.
@@ -202,7 +202,7 @@ internal unsafe partial class Module1
     /// Assignment reuses the existing buffer whenever the source fits in the current size or
     /// capacity, and allocates only when it does not. Assigning a vector to itself changes nothing.
     /// </summary>
-    internal static std.NfInfo* AssignVector(std.NfInfo* vector, std.NfInfo* _Right)
+    internal static std.NameVector* AssignVector(std.NameVector* vector, std.NameVector* _Right)
     {
         if (vector != _Right)
         {
@@ -255,7 +255,7 @@ internal unsafe partial class Module1
         return vector;
     }
 
-    internal static std.VectorDistance* GetVectorBegin(std.NfInfo* vector, std.VectorDistance* result)
+    internal static std.VectorDistance* GetVectorBegin(std.NameVector* vector, std.VectorDistance* result)
     {
         npsopt.NpsOptName* first = *(npsopt.NpsOptName**)((byte*)vector + 4);
         *(int*)result = 0;
@@ -265,12 +265,12 @@ internal unsafe partial class Module1
         {
             _invalid_parameter_noinfo();
         }
-        *(std.NfInfo**)result = vector;
+        *(std.NameVector**)result = vector;
         *(npsopt.NpsOptName**)((byte*)result + 4) = first;
         return result;
     }
 
-    internal static std.VectorDistance* GetVectorEnd(std.NfInfo* vector, std.VectorDistance* result)
+    internal static std.VectorDistance* GetVectorEnd(std.NameVector* vector, std.VectorDistance* result)
     {
         npsopt.NpsOptName* last = *(npsopt.NpsOptName**)((byte*)vector + 8);
         *(int*)result = 0;
@@ -278,12 +278,12 @@ internal unsafe partial class Module1
         {
             _invalid_parameter_noinfo();
         }
-        *(std.NfInfo**)result = vector;
+        *(std.NameVector**)result = vector;
         *(npsopt.NpsOptName**)((byte*)result + 4) = last;
         return result;
     }
 
-    internal static uint GetVectorSize(std.NfInfo* vector)
+    internal static uint GetVectorSize(std.NameVector* vector)
     {
         int first = *(int*)((byte*)vector + 4);
         if (first == 0)
@@ -344,14 +344,14 @@ internal unsafe partial class Module1
         *(int*)((byte*)map + 4) = 0;
     }
 
-    internal static void DestroyPairValue(std.NjInfo* pair)
+    internal static void DestroyPairValue(std.TypeNamePair* pair)
     {
         DestroyString((std.ResourceHandle*)((byte*)pair + 4));
     }
 
-    internal static void ClearPairVector(std.NgInfo* pair)
+    internal static void ClearPairVector(std.NameVectorPair* pair)
     {
-        std.NfInfo* vector = (std.NfInfo*)((byte*)pair + 4);
+        std.NameVector* vector = (std.NameVector*)((byte*)pair + 4);
         void* first = *(void**)((byte*)vector + 4);
         if (first != null)
         {
@@ -425,42 +425,42 @@ internal unsafe partial class Module1
         return allocator;
     }
 
-    internal static datacomponent.ComponentType* GetNodeComponentType(std.NmTree._Node* _Pnode)
+    internal static datacomponent.ComponentType* GetNodeComponentType(std.TypeNameTree._Node* _Pnode)
     {
         return (datacomponent.ComponentType*)((byte*)_Pnode + 12);
     }
 
-    internal static std.SetContainer* InitSetHeadNode(std.SetContainer* set, std.NodeRef* _Parg, std.NativeRecordN* _Al)
+    internal static std.TypeNameMap* InitSetHeadNode(std.TypeNameMap* set, std.NodeRef* _Parg, std.NativeRecordN* _Al)
     {
-        std.NmTree._Node* head = AllocateHeadNode(set);
-        *(std.NmTree._Node**)((byte*)set + 4) = head;
+        std.TypeNameTree._Node* head = AllocateHeadNode(set);
+        *(std.TypeNameTree._Node**)((byte*)set + 4) = head;
         *((sbyte*)head + 45) = 1;
-        *(std.NmTree._Node**)((byte*)head + 4) = head;
-        *(std.NmTree._Node**)head = head;
-        *(std.NmTree._Node**)((byte*)head + 8) = head;
+        *(std.TypeNameTree._Node**)((byte*)head + 4) = head;
+        *(std.TypeNameTree._Node**)head = head;
+        *(std.TypeNameTree._Node**)((byte*)head + 8) = head;
         *(int*)((byte*)set + 8) = 0;
         return set;
     }
 
-    internal static std.SetContainer.iterator* MakeSetIterator(std.SetContainer* set, std.SetContainer.iterator* result)
+    internal static std.TypeNameMap.iterator* MakeSetIterator(std.TypeNameMap* set, std.TypeNameMap.iterator* result)
     {
         *(int*)((byte*)result + 4) = *(int*)((byte*)set + 4);
-        *(std.SetContainer**)result = set;
+        *(std.TypeNameMap**)result = set;
         return result;
     }
 
-    internal static std.SetContainer.iterator* FindSetEntry(std.SetContainer* set, std.SetContainer.iterator* result, datacomponent.ComponentType* _Keyval)
+    internal static std.TypeNameMap.iterator* FindSetEntry(std.TypeNameMap* set, std.TypeNameMap.iterator* result, datacomponent.ComponentType* _Keyval)
     {
         // The lookup runs before the null check on the container. The check only guards the
         // iterator's owner field.
-        std.NmTree._Node* node = LowerBound(set, _Keyval);
+        std.TypeNameTree._Node* node = LowerBound(set, _Keyval);
         *(int*)result = 0;
-        *(std.NmTree._Node**)((byte*)result + 4) = node;
+        *(std.TypeNameTree._Node**)((byte*)result + 4) = node;
         if (set == null)
         {
             _invalid_parameter_noinfo();
         }
-        *(std.SetContainer**)result = set;
+        *(std.TypeNameMap**)result = set;
         return result;
     }
 
@@ -480,41 +480,41 @@ internal unsafe partial class Module1
         return *(int*)_Left < *(int*)_Right;
     }
 
-    internal static npsopt.NpsOptName* GetNodeName(std.NtTree._Node* _Pnode)
+    internal static npsopt.NpsOptName* GetNodeName(std.NameVectorTree._Node* _Pnode)
     {
         return (npsopt.NpsOptName*)((byte*)_Pnode + 12);
     }
 
-    internal static std.TreeContainer* InitMapHeadNode(std.TreeContainer* map, std.SourceRef* _Parg, std.NativeRecordU* _Al)
+    internal static std.NameVectorMap* InitMapHeadNode(std.NameVectorMap* map, std.SourceRef* _Parg, std.NativeRecordU* _Al)
     {
         // This map's node type keeps its nil flag at offset 33, not 45.
-        std.NtTree._Node* head = AllocateHeadNode(map);
-        *(std.NtTree._Node**)((byte*)map + 4) = head;
+        std.NameVectorTree._Node* head = AllocateHeadNode(map);
+        *(std.NameVectorTree._Node**)((byte*)map + 4) = head;
         *((sbyte*)head + 33) = 1;
-        *(std.NtTree._Node**)((byte*)head + 4) = head;
-        *(std.NtTree._Node**)head = head;
-        *(std.NtTree._Node**)((byte*)head + 8) = head;
+        *(std.NameVectorTree._Node**)((byte*)head + 4) = head;
+        *(std.NameVectorTree._Node**)head = head;
+        *(std.NameVectorTree._Node**)((byte*)head + 8) = head;
         *(int*)((byte*)map + 8) = 0;
         return map;
     }
 
-    internal static std.TreeContainer.iterator* MakeMapIterator(std.TreeContainer* map, std.TreeContainer.iterator* result)
+    internal static std.NameVectorMap.iterator* MakeMapIterator(std.NameVectorMap* map, std.NameVectorMap.iterator* result)
     {
         *(int*)((byte*)result + 4) = *(int*)((byte*)map + 4);
-        *(std.TreeContainer**)result = map;
+        *(std.NameVectorMap**)result = map;
         return result;
     }
 
-    internal static std.TreeContainer.iterator* FindMapEntry(std.TreeContainer* map, std.TreeContainer.iterator* result, npsopt.NpsOptName* _Keyval)
+    internal static std.NameVectorMap.iterator* FindMapEntry(std.NameVectorMap* map, std.NameVectorMap.iterator* result, npsopt.NpsOptName* _Keyval)
     {
-        std.NtTree._Node* node = LowerBound(map, _Keyval);
+        std.NameVectorTree._Node* node = LowerBound(map, _Keyval);
         *(int*)result = 0;
-        *(std.NtTree._Node**)((byte*)result + 4) = node;
+        *(std.NameVectorTree._Node**)((byte*)result + 4) = node;
         if (map == null)
         {
             _invalid_parameter_noinfo();
         }
-        *(std.TreeContainer**)result = map;
+        *(std.NameVectorMap**)result = map;
         return result;
     }
 
@@ -557,39 +557,39 @@ internal unsafe partial class Module1
         return allocator;
     }
 
-    internal static npsopt.NpsOptName* GetEntryName(std.CxTree._Node* _Pnode)
+    internal static npsopt.NpsOptName* GetEntryName(std.NameComponentTree._Node* _Pnode)
     {
         return (npsopt.NpsOptName*)((byte*)_Pnode + 12);
     }
 
-    internal static std.NodeList* InitNameList(std.NodeList* list, std.SourceRef* _Parg, std.StateTag* _Al)
+    internal static std.NameComponentMap* InitNameList(std.NameComponentMap* list, std.SourceRef* _Parg, std.StateTag* _Al)
     {
-        std.CxTree._Node* head = AllocateHeadNode(list);
-        *(std.CxTree._Node**)((byte*)list + 4) = head;
+        std.NameComponentTree._Node* head = AllocateHeadNode(list);
+        *(std.NameComponentTree._Node**)((byte*)list + 4) = head;
         *((sbyte*)head + 21) = 1;
-        *(std.CxTree._Node**)((byte*)head + 4) = head;
-        *(std.CxTree._Node**)head = head;
-        *(std.CxTree._Node**)((byte*)head + 8) = head;
+        *(std.NameComponentTree._Node**)((byte*)head + 4) = head;
+        *(std.NameComponentTree._Node**)head = head;
+        *(std.NameComponentTree._Node**)((byte*)head + 8) = head;
         *(int*)((byte*)list + 8) = 0;
         return list;
     }
 
-    internal static std.NodeList.iterator* FindNameEntry(std.NodeList* list, std.NodeList.iterator* result, npsopt.NpsOptName* _Keyval)
+    internal static std.NameComponentMap.iterator* FindNameEntry(std.NameComponentMap* list, std.NameComponentMap.iterator* result, npsopt.NpsOptName* _Keyval)
     {
-        std.CxTree._Node* node = LowerBound(list, _Keyval);
+        std.NameComponentTree._Node* node = LowerBound(list, _Keyval);
         *(int*)result = 0;
-        *(std.CxTree._Node**)((byte*)result + 4) = node;
+        *(std.NameComponentTree._Node**)((byte*)result + 4) = node;
         if (list == null)
         {
             _invalid_parameter_noinfo();
         }
-        *(std.NodeList**)result = list;
+        *(std.NameComponentMap**)result = list;
         return result;
     }
 
-    internal static void FreeNameTree(std.NodeList* list, std.CxTree._Node* _Rootnode)
+    internal static void FreeNameTree(std.NameComponentMap* list, std.NameComponentTree._Node* _Rootnode)
     {
-        std.CxTree._Node* _Tmp = _Rootnode;
+        std.NameComponentTree._Node* _Tmp = _Rootnode;
         // The byte at offset 21 is nonzero on the sentinel head node, which ends the recursion.
         // Each pass frees the right subtree recursively and then walks left, so recursion depth
         // follows the right links only.
@@ -597,10 +597,10 @@ internal unsafe partial class Module1
         {
             do
             {
-                FreeNameTree(list, *(std.CxTree._Node**)((byte*)_Tmp + 8));
+                FreeNameTree(list, *(std.NameComponentTree._Node**)((byte*)_Tmp + 8));
                 // The left child is read before the node is freed, because its links cannot be
                 // read after delete.
-                _Tmp = *(std.CxTree._Node**)_Tmp;
+                _Tmp = *(std.NameComponentTree._Node**)_Tmp;
                 delete((void*)_Rootnode);
                 _Rootnode = _Tmp;
             }
@@ -608,19 +608,19 @@ internal unsafe partial class Module1
         }
     }
 
-    internal static std.CxTree._Node** GetNameHeadLink(std.NodeList* list)
+    internal static std.NameComponentTree._Node** GetNameHeadLink(std.NameComponentMap* list)
     {
-        return (std.CxTree._Node**)*(byte**)((byte*)list + 4);
+        return (std.NameComponentTree._Node**)*(byte**)((byte*)list + 4);
     }
 
-    internal static std.CxTree._Node** GetNameRightLink(std.NodeList* list)
+    internal static std.NameComponentTree._Node** GetNameRightLink(std.NameComponentMap* list)
     {
-        return (std.CxTree._Node**)(*(byte**)((byte*)list + 4) + 8);
+        return (std.NameComponentTree._Node**)(*(byte**)((byte*)list + 4) + 8);
     }
 
-    internal static std.CxTree._Node** GetNameLeftLink(std.NodeList* list)
+    internal static std.NameComponentTree._Node** GetNameLeftLink(std.NameComponentMap* list)
     {
-        return (std.CxTree._Node**)(*(byte**)((byte*)list + 4) + 4);
+        return (std.NameComponentTree._Node**)(*(byte**)((byte*)list + 4) + 4);
     }
 
     internal static std.StateTag* GetNameAllocatorSelf(std.StateTag* allocator)
@@ -628,47 +628,47 @@ internal unsafe partial class Module1
         return allocator;
     }
 
-    internal static std.NodeList.iterator* InitIteratorAtNode(std.NodeList.iterator* iterator, std.CxTree._Node* _Pnode, std.NodeList* _Plist)
+    internal static std.NameComponentMap.iterator* InitIteratorAtNode(std.NameComponentMap.iterator* iterator, std.NameComponentTree._Node* _Pnode, std.NameComponentMap* _Plist)
     {
         *(int*)iterator = 0;
-        *(std.CxTree._Node**)((byte*)iterator + 4) = _Pnode;
+        *(std.NameComponentTree._Node**)((byte*)iterator + 4) = _Pnode;
         if (_Plist == null)
         {
             _invalid_parameter_noinfo();
         }
-        *(std.NodeList**)iterator = _Plist;
+        *(std.NameComponentMap**)iterator = _Plist;
         return iterator;
     }
 
-    internal static std.NodeList.const_iterator* ResetConstIterator(std.NodeList.const_iterator* iterator)
+    internal static std.NameComponentMap.const_iterator* ResetConstIterator(std.NameComponentMap.const_iterator* iterator)
     {
         *(int*)iterator = 0;
         *(int*)((byte*)iterator + 4) = 0;
         return iterator;
     }
 
-    internal static std.NodeList.const_iterator* FinalizeConstIterator(std.NodeList.const_iterator* iterator)
+    internal static std.NameComponentMap.const_iterator* FinalizeConstIterator(std.NameComponentMap.const_iterator* iterator)
     {
         ZeroIterator(iterator);
         return iterator;
     }
 
-    internal static std.CxTree._Node* GetIteratorNode2(std.NodeList.const_iterator* iterator)
+    internal static std.NameComponentTree._Node* GetIteratorNode(std.NameComponentMap.const_iterator* iterator)
     {
-        return *(std.CxTree._Node**)((byte*)iterator + 4);
+        return *(std.NameComponentTree._Node**)((byte*)iterator + 4);
     }
 
     /// <summary>
     /// Both halves of the pair are 32-bit values copied bit for bit.
     /// </summary>
-    internal static std.OptNameView* MakeNameComponentPair(std.OptNameView* pair, npsopt.NpsOptName* _Val1, datacomponent.DataComponent** _Val2)
+    internal static std.NameComponentPair* MakeNameComponentPair(std.NameComponentPair* pair, npsopt.NpsOptName* _Val1, datacomponent.DataComponent** _Val2)
     {
         *(int*)pair = *(int*)_Val1;
         *(int*)((byte*)pair + 4) = *(int*)_Val2;
         return pair;
     }
 
-    internal static uint GetVectorCapacity(std.NfInfo* vector)
+    internal static uint GetVectorCapacity(std.NameVector* vector)
     {
         int first = *(int*)((byte*)vector + 4);
         if (first == 0)
@@ -680,7 +680,7 @@ internal unsafe partial class Module1
         return (uint)((*(int*)((byte*)vector + 12) - first) >> 2);
     }
 
-    internal static bool ReserveVector(std.NfInfo* vector, uint _Capacity)
+    internal static bool ReserveVector(std.NameVector* vector, uint _Capacity)
     {
         *(int*)((byte*)vector + 4) = 0;
         *(int*)((byte*)vector + 8) = 0;
@@ -705,11 +705,11 @@ internal unsafe partial class Module1
         return true;
     }
 
-    internal static void EmptyRangeCopy(std.NfInfo* vector, npsopt.NpsOptName* _First, npsopt.NpsOptName* _Last)
+    internal static void EmptyRangeCopy(std.NameVector* vector, npsopt.NpsOptName* _First, npsopt.NpsOptName* _Last)
     {
     }
 
-    internal static void DeallocateVector(std.NfInfo* vector)
+    internal static void DeallocateVector(std.NameVector* vector)
     {
         void* first = *(void**)((byte*)vector + 4);
         if (first != null)
@@ -862,7 +862,7 @@ internal unsafe partial class Module1
         return *(int*)((byte*)iterator + 4) == *(int*)((byte*)_Right + 4);
     }
 
-    internal static bool MapIterEquals(std.TreeContainer.const_iterator* iterator, std.TreeContainer.const_iterator* _Right)
+    internal static bool MapIterEquals(std.NameVectorMap.const_iterator* iterator, std.NameVectorMap.const_iterator* _Right)
     {
         int container = *(int*)iterator;
         if (container == 0 || container != *(int*)_Right)
@@ -872,27 +872,27 @@ internal unsafe partial class Module1
         return *(int*)((byte*)iterator + 4) == *(int*)((byte*)_Right + 4);
     }
 
-    internal static std.NtTree._Node* GetMapIteratorNode(std.TreeContainer.const_iterator* iterator)
+    internal static std.NameVectorTree._Node* GetMapIteratorNode(std.NameVectorMap.const_iterator* iterator)
     {
-        return *(std.NtTree._Node**)((byte*)iterator + 4);
+        return *(std.NameVectorTree._Node**)((byte*)iterator + 4);
     }
 
-    internal static std.NgInfo* MakePairVectorEntry(std.NgInfo* pair, npsopt.NpsOptName* _Val1, std.NfInfo* _Val2)
+    internal static std.NameVectorPair* MakePairVectorEntry(std.NameVectorPair* pair, npsopt.NpsOptName* _Val1, std.NameVector* _Val2)
     {
         *(int*)pair = *(int*)_Val1;
         // The vector half is copy-constructed through ConstructVectorCopy rather than copied byte for byte.
-        ConstructVectorCopy((std.NfInfo*)((byte*)pair + 4), _Val2);
+        ConstructVectorCopy((std.NameVector*)((byte*)pair + 4), _Val2);
         return pair;
     }
 
-    internal static std.MapContainer.PairValueZero* MakeMapIteratorByMz(std.MapContainer* map, std.MapContainer.PairValueZero* result)
+    internal static std.MapContainer.PairValueZero* MakeMapIterator(std.MapContainer* map, std.MapContainer.PairValueZero* result)
     {
         *(int*)((byte*)result + 4) = *(int*)((byte*)map + 4);
         *(std.MapContainer**)result = map;
         return result;
     }
 
-    internal static std.MapContainer.PairValue* MakeMapIteratorByMy(std.MapContainer* map, std.MapContainer.PairValue* result)
+    internal static std.MapContainer.PairValue* MakeMapIterator(std.MapContainer* map, std.MapContainer.PairValue* result)
     {
         *(int*)((byte*)result + 4) = *(int*)((byte*)map + 4);
         *(std.MapContainer**)result = map;
@@ -906,12 +906,12 @@ internal unsafe partial class Module1
         *(int*)((byte*)map + 4) = 0;
     }
 
-    internal static std.TagAllocatorView* GetOdAllocatorSelf(std.TagAllocatorView* view, std.EmptyTag* _Al)
+    internal static std.TagAllocatorView* GetTagAllocatorSelf(std.TagAllocatorView* view, std.EmptyTag* _Al)
     {
         return view;
     }
 
-    internal static bool SetIterEquals(std.SetContainer.const_iterator* iterator, std.SetContainer.const_iterator* _Right)
+    internal static bool SetIterEquals(std.TypeNameMap.const_iterator* iterator, std.TypeNameMap.const_iterator* _Right)
     {
         int container = *(int*)iterator;
         if (container == 0 || container != *(int*)_Right)
@@ -921,12 +921,12 @@ internal unsafe partial class Module1
         return *(int*)((byte*)iterator + 4) == *(int*)((byte*)_Right + 4);
     }
 
-    internal static std.NmTree._Node* GetSetIteratorNode(std.SetContainer.const_iterator* iterator)
+    internal static std.TypeNameTree._Node* GetSetIteratorNode(std.TypeNameMap.const_iterator* iterator)
     {
-        return *(std.NmTree._Node**)((byte*)iterator + 4);
+        return *(std.TypeNameTree._Node**)((byte*)iterator + 4);
     }
 
-    internal static std.NjInfo* MakeComponentValuePair(std.NjInfo* pair, datacomponent.ComponentType* _Val1, std.ResourceHandle* _Val2)
+    internal static std.TypeNamePair* MakeComponentValuePair(std.TypeNamePair* pair, datacomponent.ComponentType* _Val1, std.ResourceHandle* _Val2)
     {
         *(int*)pair = *(int*)_Val1;
         // The handle half is copied through ConstructString rather than byte for byte.
@@ -946,7 +946,7 @@ internal unsafe partial class Module1
         return cursor;
     }
 
-    internal static std.PendingList* InitEmptyOgList(std.PendingList* list, std.SourceRef* _Parg, std.NativeRecordF* _Al)
+    internal static std.PendingList* InitEmptyPendingList(std.PendingList* list, std.SourceRef* _Parg, std.NativeRecordF* _Al)
     {
         return list;
     }
@@ -964,41 +964,41 @@ internal unsafe partial class Module1
     {
     }
 
-    internal static sbyte* GetNodeIsNilFlag(std.NmTree._Node* _Pnode)
+    internal static sbyte* GetNodeIsNilFlag(std.TypeNameTree._Node* _Pnode)
     {
         return (sbyte*)_Pnode + 45;
     }
 
-    internal static std.NmTree._Node** GetNodeParentSlot(std.NmTree._Node* _Pnode)
+    internal static std.TypeNameTree._Node** GetNodeParentSlot(std.TypeNameTree._Node* _Pnode)
     {
-        return (std.NmTree._Node**)_Pnode;
+        return (std.TypeNameTree._Node**)_Pnode;
     }
 
-    internal static std.NmTree._Node** GetNodeLeftSlot(std.NmTree._Node* _Pnode)
+    internal static std.TypeNameTree._Node** GetNodeLeftSlot(std.TypeNameTree._Node* _Pnode)
     {
-        return (std.NmTree._Node**)((byte*)_Pnode + 4);
+        return (std.TypeNameTree._Node**)((byte*)_Pnode + 4);
     }
 
-    internal static std.NmTree._Node** GetNodeRightSlot(std.NmTree._Node* _Pnode)
+    internal static std.TypeNameTree._Node** GetNodeRightSlot(std.TypeNameTree._Node* _Pnode)
     {
-        return (std.NmTree._Node**)((byte*)_Pnode + 8);
+        return (std.TypeNameTree._Node**)((byte*)_Pnode + 8);
     }
 
-    internal static std.NjInfo* GetNodeValueRef(std.NmTree._Node* _Pnode)
+    internal static std.TypeNamePair* GetNodeValueRef(std.TypeNameTree._Node* _Pnode)
     {
-        return (std.NjInfo*)((byte*)_Pnode + 12);
+        return (std.TypeNamePair*)((byte*)_Pnode + 12);
     }
 
-    internal static uint GetSetSize(std.SetContainer* set)
+    internal static uint GetSetSize(std.TypeNameMap* set)
     {
         // The element count is kept at offset 8 of the container.
         return (uint)(*(int*)((byte*)set + 8));
     }
 
-    internal static std.NmTree._Node** GetSetHeadSlot(std.SetContainer* set)
+    internal static std.TypeNameTree._Node** GetSetHeadSlot(std.TypeNameMap* set)
     {
         // Returns the head node's right link at offset 8, not the head node itself.
-        return (std.NmTree._Node**)(*(byte**)((byte*)set + 4) + 8);
+        return (std.TypeNameTree._Node**)(*(byte**)((byte*)set + 4) + 8);
     }
 
     internal static std.SetPairScaffold* InitEmptySetPair(std.SetPairScaffold* pair, std.NodeRef* _Parg, std.NativeRecordN* _Al)
@@ -1006,52 +1006,52 @@ internal unsafe partial class Module1
         return pair;
     }
 
-    internal static datacomponent.ComponentType* GetComponentTypeFromPair(std.NjInfo* _Val)
+    internal static datacomponent.ComponentType* GetComponentTypeFromPair(std.TypeNamePair* _Val)
     {
         return (datacomponent.ComponentType*)_Val;
     }
 
-    internal static void FreeSetNode(std.OoHandle* allocator, std.NmTree._Node* _Ptr, uint count)
+    internal static void FreeSetNode(std.OoHandle* allocator, std.TypeNameTree._Node* _Ptr, uint count)
     {
         delete((void*)_Ptr);
     }
 
-    internal static void DiscardSetNodeRef(std.OpHandle* allocator, std.NmTree._Node** _Ptr)
+    internal static void DiscardSetNodeRef(std.OpHandle* allocator, std.TypeNameTree._Node** _Ptr)
     {
     }
 
-    internal static sbyte* GetMapNodeIsNilFlag(std.NtTree._Node* _Pnode)
+    internal static sbyte* GetMapNodeIsNilFlag(std.NameVectorTree._Node* _Pnode)
     {
         return (sbyte*)_Pnode + 33;
     }
 
-    internal static std.NtTree._Node** GetMapNodeParentSlot(std.NtTree._Node* _Pnode)
+    internal static std.NameVectorTree._Node** GetMapNodeParentSlot(std.NameVectorTree._Node* _Pnode)
     {
-        return (std.NtTree._Node**)_Pnode;
+        return (std.NameVectorTree._Node**)_Pnode;
     }
 
-    internal static std.NtTree._Node** GetMapNodeLeftSlot(std.NtTree._Node* _Pnode)
+    internal static std.NameVectorTree._Node** GetMapNodeLeftSlot(std.NameVectorTree._Node* _Pnode)
     {
-        return (std.NtTree._Node**)((byte*)_Pnode + 4);
+        return (std.NameVectorTree._Node**)((byte*)_Pnode + 4);
     }
 
-    internal static std.NtTree._Node** GetMapNodeRightSlot(std.NtTree._Node* _Pnode)
+    internal static std.NameVectorTree._Node** GetMapNodeRightSlot(std.NameVectorTree._Node* _Pnode)
     {
-        return (std.NtTree._Node**)((byte*)_Pnode + 8);
+        return (std.NameVectorTree._Node**)((byte*)_Pnode + 8);
     }
 
-    internal static std.NgInfo* GetMapNodeValueRef(std.NtTree._Node* _Pnode)
+    internal static std.NameVectorPair* GetMapNodeValueRef(std.NameVectorTree._Node* _Pnode)
     {
-        return (std.NgInfo*)((byte*)_Pnode + 12);
+        return (std.NameVectorPair*)((byte*)_Pnode + 12);
     }
 
-    internal static uint GetMapSize(std.TreeContainer* map)
+    internal static uint GetMapSize(std.NameVectorMap* map)
     {
         return (uint)(*(int*)((byte*)map + 8));
     }
 
-    internal static std.NtTree._Node** GetMapHeadSlot(std.TreeContainer* map)
+    internal static std.NameVectorTree._Node** GetMapHeadSlot(std.NameVectorMap* map)
     {
-        return (std.NtTree._Node**)(*(byte**)((byte*)map + 4) + 8);
+        return (std.NameVectorTree._Node**)(*(byte**)((byte*)map + 4) + 8);
     }
 }

@@ -306,7 +306,7 @@ internal unsafe partial class Module1
         *(int*)((byte*)it + 4) = 0;
     }
 
-    internal static void ZeroIterator(std.NodeList.const_iterator* it)
+    internal static void ZeroIterator(std.NameComponentMap.const_iterator* it)
     {
         *(int*)it = 0;
         *(int*)((byte*)it + 4) = 0;
@@ -329,9 +329,9 @@ internal unsafe partial class Module1
     internal static std.CwTree._Node* AllocateHeadNode(std.AbContainer* tree) { return (std.CwTree._Node*)NewNode(48); }
     internal static std.JhTree._Node* AllocateHeadNode(std.GqContainer* tree) { return (std.JhTree._Node*)NewNode(48); }
     internal static std.LuNode._Node* AllocateHeadNode(std.LhContainer* tree) { return (std.LuNode._Node*)NewNode(24); }
-    internal static std.NmTree._Node* AllocateHeadNode(std.SetContainer* tree) { return (std.NmTree._Node*)NewNode(48); }
-    internal static std.NtTree._Node* AllocateHeadNode(std.TreeContainer* tree) { return (std.NtTree._Node*)NewNode(36); }
-    internal static std.CxTree._Node* AllocateHeadNode(std.NodeList* tree) { return (std.CxTree._Node*)NewNode(24); }
+    internal static std.TypeNameTree._Node* AllocateHeadNode(std.TypeNameMap* tree) { return (std.TypeNameTree._Node*)NewNode(48); }
+    internal static std.NameVectorTree._Node* AllocateHeadNode(std.NameVectorMap* tree) { return (std.NameVectorTree._Node*)NewNode(36); }
+    internal static std.NameComponentTree._Node* AllocateHeadNode(std.NameComponentMap* tree) { return (std.NameComponentTree._Node*)NewNode(24); }
     internal static void* AllocateHeadNode(std.MapContainer* tree) { return (void*)NewNode(36); }
 
     /// <summary>Lower bound: the first node whose key is not less than the key, else the head.</summary>
@@ -365,22 +365,22 @@ internal unsafe partial class Module1
         return (std.TreeNodeBase._Node*)LowerBound(tree, 69, k => CompareStrings((std.ResourceHandle*)k, key) < 0);
     }
 
-    internal static std.NmTree._Node* LowerBound(std.SetContainer* tree, datacomponent.ComponentType* key)
+    internal static std.TypeNameTree._Node* LowerBound(std.TypeNameMap* tree, datacomponent.ComponentType* key)
     {
         int value = *(int*)key;
-        return (std.NmTree._Node*)LowerBound(tree, 45, k => *(int*)k < value);
+        return (std.TypeNameTree._Node*)LowerBound(tree, 45, k => *(int*)k < value);
     }
 
-    internal static std.NtTree._Node* LowerBound(std.TreeContainer* tree, npsopt.NpsOptName* key)
+    internal static std.NameVectorTree._Node* LowerBound(std.NameVectorMap* tree, npsopt.NpsOptName* key)
     {
         int value = *(int*)key;
-        return (std.NtTree._Node*)LowerBound(tree, 33, k => *(int*)k < value);
+        return (std.NameVectorTree._Node*)LowerBound(tree, 33, k => *(int*)k < value);
     }
 
-    internal static std.CxTree._Node* LowerBound(std.NodeList* tree, npsopt.NpsOptName* key)
+    internal static std.NameComponentTree._Node* LowerBound(std.NameComponentMap* tree, npsopt.NpsOptName* key)
     {
         int value = *(int*)key;
-        return (std.CxTree._Node*)LowerBound(tree, 21, k => *(int*)k < value);
+        return (std.NameComponentTree._Node*)LowerBound(tree, 21, k => *(int*)k < value);
     }
 
     /// <summary>
@@ -506,7 +506,7 @@ internal unsafe partial class Module1
 
     internal static void EraseAll(std.MapContainer* map)
     {
-        EraseAll(map, 33, value => ClearPairVector((std.NgInfo*)value));
+        EraseAll(map, 33, value => ClearPairVector((std.NameVectorPair*)value));
     }
 
     private static int CloneNodes(int source, int parent, int head, int nil, uint size, int strings)
@@ -564,7 +564,7 @@ internal unsafe partial class Module1
 
     // ---- vectors: +4 first, +8 last, +12 end
 
-    internal static void ConstructFilledVector(std.NfInfo* vector, uint count, npsopt.NpsOptName* value)
+    internal static void ConstructFilledVector(std.NameVector* vector, uint count, npsopt.NpsOptName* value)
     {
         if (ReserveVector(vector, count))
         {
@@ -577,7 +577,7 @@ internal unsafe partial class Module1
         }
     }
 
-    internal static void ConstructVectorCopy(std.NfInfo* vector, std.NfInfo* source)
+    internal static void ConstructVectorCopy(std.NameVector* vector, std.NameVector* source)
     {
         if (ReserveVector(vector, GetVectorSize(source)))
         {
@@ -585,12 +585,12 @@ internal unsafe partial class Module1
         }
     }
 
-    internal static void ClearVector(std.NfInfo* vector)
+    internal static void ClearVector(std.NameVector* vector)
     {
         *(int*)((byte*)vector + 8) = *(int*)((byte*)vector + 4);
     }
 
-    internal static npsopt.NpsOptName* CopyIntoSlots(std.NfInfo* vector, npsopt.NpsOptName* first, npsopt.NpsOptName* last, npsopt.NpsOptName* dest)
+    internal static npsopt.NpsOptName* CopyIntoSlots(std.NameVector* vector, npsopt.NpsOptName* first, npsopt.NpsOptName* last, npsopt.NpsOptName* dest)
     {
         return CopyRangeToDest(first, last, dest);
     }

@@ -17,7 +17,7 @@ namespace std
     internal struct af { }
 
     [StructLayout(LayoutKind.Sequential, Size = 16), NativeCppClass]
-    internal struct NfInfo { }
+    internal struct NameVector { }
 
     [StructLayout(LayoutKind.Sequential, Size = 16), NativeCppClass]
     internal struct VectorBase { }
@@ -91,7 +91,7 @@ namespace std
     }
 
     [StructLayout(LayoutKind.Sequential, Size = 12), NativeCppClass]
-    internal struct SetContainer
+    internal struct TypeNameMap
     {
         [StructLayout(LayoutKind.Sequential, Size = 8), NativeCppClass]
         internal struct iterator { }
@@ -100,7 +100,7 @@ namespace std
     }
 
     [StructLayout(LayoutKind.Sequential, Size = 12), NativeCppClass]
-    internal struct TreeContainer
+    internal struct NameVectorMap
     {
         [StructLayout(LayoutKind.Sequential, Size = 8), NativeCppClass]
         internal struct iterator { }
@@ -118,7 +118,7 @@ namespace std
     }
 
     [StructLayout(LayoutKind.Sequential, Size = 12), NativeCppClass]
-    internal struct NodeList
+    internal struct NameComponentMap
     {
         [StructLayout(LayoutKind.Sequential, Size = 8), NativeCppClass]
         internal struct iterator { }
@@ -176,7 +176,7 @@ namespace std
     }
 
     [StructLayout(LayoutKind.Sequential), NativeCppClass]
-    internal struct NmTree
+    internal struct TypeNameTree
     {
         [StructLayout(LayoutKind.Sequential, Size = 48), NativeCppClass]
         internal struct _Node { }
@@ -190,14 +190,14 @@ namespace std
     }
 
     [StructLayout(LayoutKind.Sequential), NativeCppClass]
-    internal struct NtTree
+    internal struct NameVectorTree
     {
         [StructLayout(LayoutKind.Sequential, Size = 36), NativeCppClass]
         internal struct _Node { }
     }
 
     [StructLayout(LayoutKind.Sequential), NativeCppClass]
-    internal struct CxTree
+    internal struct NameComponentTree
     {
         [StructLayout(LayoutKind.Sequential, Size = 24), NativeCppClass]
         internal struct _Node { }
@@ -214,13 +214,13 @@ namespace std
     internal struct ValueHolder { }
 
     [StructLayout(LayoutKind.Sequential, Size = 32), NativeCppClass]
-    internal struct NjInfo { }
+    internal struct TypeNamePair { }
 
     [StructLayout(LayoutKind.Sequential, Size = 20), NativeCppClass]
-    internal struct NgInfo { }
+    internal struct NameVectorPair { }
 
     [StructLayout(LayoutKind.Sequential, Size = 8), NativeCppClass]
-    internal struct OptNameView { }
+    internal struct NameComponentPair { }
 
     [StructLayout(LayoutKind.Sequential, Size = 28), NativeCppClass]
     internal struct HfValue { }

@@ -57,14 +57,14 @@ public unsafe class RuntimeTests
         }
     }
 
-    private static std.NfInfo* Vector(uint count, int value)
+    private static std.NameVector* Vector(uint count, int value)
     {
-        var vector = (std.NfInfo*)Module1.@new(16);
+        var vector = (std.NameVector*)Module1.@new(16);
         Module1.InitVectorFilled(vector, count, (npsopt.NpsOptName*)&value);
         return vector;
     }
 
-    private static int[] Items(std.NfInfo* vector)
+    private static int[] Items(std.NameVector* vector)
     {
         var items = new int[Module1.GetVectorSize(vector)];
         for (int i = 0; i < items.Length; i++)
@@ -77,7 +77,7 @@ public unsafe class RuntimeTests
     [Fact]
     public void AssignVectorShrinksFillsCapacityOrReallocates()
     {
-        std.NfInfo* target = Vector(5, 1);
+        std.NameVector* target = Vector(5, 1);
         int buffer = *(int*)((byte*)target + 4);
 
         Module1.AssignVector(target, Vector(3, 2));
