@@ -386,17 +386,17 @@ internal unsafe partial class Module1
         return allocator;
     }
 
-    internal static std.NativeRecordK* GetNodeAllocatorRef(std.NativeRecordK* allocator)
+    internal static std.NameAllocator* GetNodeAllocatorRef(std.NameAllocator* allocator)
     {
         return allocator;
     }
 
-    internal static std.NativeRecordK* AssignNodeAllocator(std.NativeRecordK* allocator, std.NativeRecordK* other)
+    internal static std.NameAllocator* AssignNodeAllocator(std.NameAllocator* allocator, std.NameAllocator* other)
     {
         return allocator;
     }
 
-    internal static void FreeBlock(std.NativeRecordK* allocator, npsopt.NpsOptName* _Ptr, uint count)
+    internal static void FreeBlock(std.NameAllocator* allocator, npsopt.NpsOptName* _Ptr, uint count)
     {
         delete((void*)_Ptr);
     }
@@ -430,7 +430,7 @@ internal unsafe partial class Module1
         return (datacomponent.ComponentType*)((byte*)_Pnode + 12);
     }
 
-    internal static std.TypeNameMap* InitSetHeadNode(std.TypeNameMap* set, std.NodeRef* _Parg, std.NativeRecordN* _Al)
+    internal static std.TypeNameMap* InitSetHeadNode(std.TypeNameMap* set, std.NodeRef* _Parg, std.TypeNameNodeAllocator* _Al)
     {
         std.TypeNameTree._Node* head = AllocateHeadNode(set);
         *(std.TypeNameTree._Node**)((byte*)set + 4) = head;
@@ -464,12 +464,12 @@ internal unsafe partial class Module1
         return result;
     }
 
-    internal static std.NativeRecordN* GetSetNodeAllocatorSelf(std.NativeRecordN* allocator)
+    internal static std.TypeNameNodeAllocator* GetSetNodeAllocatorSelf(std.TypeNameNodeAllocator* allocator)
     {
         return allocator;
     }
 
-    internal static std.NativeRecordN* AssignSetNodeAllocator(std.NativeRecordN* allocator, std.NativeRecordN* other)
+    internal static std.TypeNameNodeAllocator* AssignSetNodeAllocator(std.TypeNameNodeAllocator* allocator, std.TypeNameNodeAllocator* other)
     {
         return allocator;
     }
@@ -485,7 +485,7 @@ internal unsafe partial class Module1
         return (npsopt.NpsOptName*)((byte*)_Pnode + 12);
     }
 
-    internal static std.NameVectorMap* InitMapHeadNode(std.NameVectorMap* map, std.SourceRef* _Parg, std.NativeRecordU* _Al)
+    internal static std.NameVectorMap* InitMapHeadNode(std.NameVectorMap* map, std.SourceRef* _Parg, std.NameVectorNodeAllocator* _Al)
     {
         // This map's node type keeps its nil flag at offset 33, not 45.
         std.NameVectorTree._Node* head = AllocateHeadNode(map);
@@ -518,7 +518,7 @@ internal unsafe partial class Module1
         return result;
     }
 
-    internal static std.NativeRecordU* GetMapAllocatorSelf(std.NativeRecordU* allocator)
+    internal static std.NameVectorNodeAllocator* GetMapAllocatorSelf(std.NameVectorNodeAllocator* allocator)
     {
         return allocator;
     }
@@ -698,7 +698,7 @@ internal unsafe partial class Module1
         }
         // A new buffer starts empty, so first and last are equal and the end-of-storage pointer is
         // first + capacity * 4.
-        npsopt.NpsOptName* storage = AllocateNames((std.NativeRecordK*)vector, _Capacity);
+        npsopt.NpsOptName* storage = AllocateNames((std.NameAllocator*)vector, _Capacity);
         *(int*)((byte*)vector + 4) = (int)storage;
         *(int*)((byte*)vector + 8) = (int)storage;
         *(int*)((byte*)vector + 12) = (int)(npsopt.NpsOptName*)((byte*)storage + _Capacity * 4);
@@ -721,7 +721,7 @@ internal unsafe partial class Module1
         *(int*)((byte*)vector + 12) = 0;
     }
 
-    internal static std.VectorAllocatorView* GetAllocatorView(std.VectorAllocatorView* view, std.NativeRecordK* _Al)
+    internal static std.VectorAllocatorView* GetAllocatorView(std.VectorAllocatorView* view, std.NameAllocator* _Al)
     {
         return view;
     }
@@ -790,7 +790,7 @@ internal unsafe partial class Module1
         {
             ThrowSetVectorTooLong();
         }
-        datacomponent.Set** storage = AllocateSetPointers((std.NativeRecordB*)list, _Capacity);
+        datacomponent.Set** storage = AllocateSetPointers((std.SetPointerAllocator*)list, _Capacity);
         *(int*)((byte*)list + 4) = (int)storage;
         *(int*)((byte*)list + 8) = (int)storage;
         *(int*)((byte*)list + 12) = (int)(datacomponent.Set**)((byte*)storage + _Capacity * 4);
@@ -816,17 +816,17 @@ internal unsafe partial class Module1
         return (datacomponent.Set**)((byte*)_Ptr + _Count * 4);
     }
 
-    internal static std.BlockAllocatorView* GetBlockAllocatorView(std.BlockAllocatorView* view, std.NativeRecordB* _Al)
+    internal static std.BlockAllocatorView* GetBlockAllocatorView(std.BlockAllocatorView* view, std.SetPointerAllocator* _Al)
     {
         return view;
     }
 
-    internal static std.NativeRecordB* GetBlockAllocatorRef(std.NativeRecordB* allocator)
+    internal static std.SetPointerAllocator* GetBlockAllocatorRef(std.SetPointerAllocator* allocator)
     {
         return allocator;
     }
 
-    internal static std.NativeRecordB* AssignBlockAllocator(std.NativeRecordB* allocator, std.NativeRecordB* other)
+    internal static std.SetPointerAllocator* AssignBlockAllocator(std.SetPointerAllocator* allocator, std.SetPointerAllocator* other)
     {
         return allocator;
     }
@@ -1001,7 +1001,7 @@ internal unsafe partial class Module1
         return (std.TypeNameTree._Node**)(*(byte**)((byte*)set + 4) + 8);
     }
 
-    internal static std.SetPairScaffold* InitEmptySetPair(std.SetPairScaffold* pair, std.NodeRef* _Parg, std.NativeRecordN* _Al)
+    internal static std.SetPairScaffold* InitEmptySetPair(std.SetPairScaffold* pair, std.NodeRef* _Parg, std.TypeNameNodeAllocator* _Al)
     {
         return pair;
     }

@@ -191,7 +191,7 @@ internal unsafe partial class Module1
     }
 
     /// <summary>String iterator += off.</summary>
-    internal static void AdvanceStringIterator(std.af* iterator, int off)
+    internal static void AdvanceStringIterator(std.StringIterator* iterator, int off)
     {
         *(int*)((byte*)iterator + 4) += off;
     }
@@ -605,7 +605,7 @@ internal unsafe partial class Module1
         return dest;
     }
 
-    internal static npsopt.NpsOptName* AllocateNames(std.NativeRecordK* allocator, uint count)
+    internal static npsopt.NpsOptName* AllocateNames(std.NameAllocator* allocator, uint count)
     {
         return (npsopt.NpsOptName*)@new(count * 4);
     }
@@ -615,7 +615,7 @@ internal unsafe partial class Module1
         throw new InvalidOperationException("vector<T> too long");
     }
 
-    internal static datacomponent.Set** AllocateSetPointers(std.NativeRecordB* allocator, uint count)
+    internal static datacomponent.Set** AllocateSetPointers(std.SetPointerAllocator* allocator, uint count)
     {
         return (datacomponent.Set**)@new(count * 4);
     }

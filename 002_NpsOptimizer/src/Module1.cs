@@ -20,9 +20,9 @@ internal partial class Module1
         return (std.CwTree._Node**)(*(int*)((nint)self + 4) + 4);
     }
 
-    internal static unsafe std.StringBuffer* ConstructAtOffset(std.StringBuffer* self, int _Off)
+    internal static unsafe std.StringIterator* ConstructAtOffset(std.StringIterator* self, int _Off)
     {
-        AdvanceStringIterator((std.af*)self, _Off);
+        AdvanceStringIterator(self, _Off);
         return self;
     }
 
@@ -306,21 +306,21 @@ internal partial class Module1
         DestroyString((std.ResourceHandle*)((nint)self + 12));
     }
 
-    internal static unsafe sbyte* GetStringBufferData(std.StringBuffer* _It)
+    internal static unsafe sbyte* GetStringIteratorData(std.StringIterator* _It)
     {
         return (sbyte*)*(int*)((nint)_It + 4);
     }
 
     internal static unsafe std.random_access_iterator_tag* SelectRandomAccessTag(
         std.random_access_iterator_tag* self,
-        std.StringBuffer* first,
-        std.StringBuffer* last
+        std.StringIterator* first,
+        std.StringIterator* last
     )
     {
         return self;
     }
 
-    internal static unsafe std._Range_checked_iterator_tag MakeRangeCheckedTag(std.StringBuffer* iterator)
+    internal static unsafe std._Range_checked_iterator_tag MakeRangeCheckedTag(std.StringIterator* iterator)
     {
         std._Range_checked_iterator_tag tag = default;
 
@@ -449,7 +449,7 @@ internal partial class Module1
         DestroyString(_Ptr);
     }
 
-    internal static unsafe sbyte* GetStringBufferDataTagged(std.StringBuffer* _It, std._Different_checked_iterator_base_type_tag __unnamed001)
+    internal static unsafe sbyte* GetStringIteratorDataTagged(std.StringIterator* _It, std._Different_checked_iterator_base_type_tag __unnamed001)
     {
         return (sbyte*)*(int*)((nint)_It + 4);
     }
@@ -540,7 +540,7 @@ internal partial class Module1
         return self;
     }
 
-    internal static unsafe sbyte* GetStringBufferPointer(std.StringBuffer* self)
+    internal static unsafe sbyte* GetStringIteratorPointer(std.StringIterator* self)
     {
         return (sbyte*)*(int*)((nint)self + 4);
     }

@@ -58,10 +58,10 @@ namespace std
     }
 
     [NativeCppClass]
-    internal struct NativeRecordB
+    internal struct SetPointerAllocator
     {
         [SpecialName]
-        public static unsafe void CopyAssign(NativeRecordB* c, NativeRecordB* t) {
+        public static unsafe void CopyAssign(SetPointerAllocator* c, SetPointerAllocator* t) {
         }
     }
 
@@ -74,26 +74,26 @@ namespace std
     }
 
     [NativeCppClass]
-    internal struct NativeRecordK
+    internal struct NameAllocator
     {
         [SpecialName]
-        public static unsafe void CopyAssign(NativeRecordK* c, NativeRecordK* t) {
+        public static unsafe void CopyAssign(NameAllocator* c, NameAllocator* t) {
         }
     }
 
     [NativeCppClass]
-    internal struct NativeRecordN
+    internal struct TypeNameNodeAllocator
     {
         [SpecialName]
-        public static unsafe void CopyAssign(NativeRecordN* c, NativeRecordN* t) {
+        public static unsafe void CopyAssign(TypeNameNodeAllocator* c, TypeNameNodeAllocator* t) {
         }
     }
 
     [NativeCppClass]
-    internal struct NativeRecordU
+    internal struct NameVectorNodeAllocator
     {
         [SpecialName]
-        public static unsafe void CopyAssign(NativeRecordU* c, NativeRecordU* t) {
+        public static unsafe void CopyAssign(NameVectorNodeAllocator* c, NameVectorNodeAllocator* t) {
         }
     }
 }

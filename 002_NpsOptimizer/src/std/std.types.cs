@@ -8,13 +8,10 @@ namespace std
     internal struct ResourceHandle { }
 
     [StructLayout(LayoutKind.Sequential, Size = 8), NativeCppClass]
-    internal struct StringBuffer { }
+    internal struct StringIterator { }
 
     [StructLayout(LayoutKind.Sequential, Size = 28), NativeCppClass]
     internal struct StringBlock { }
-
-    [StructLayout(LayoutKind.Sequential, Size = 8), NativeCppClass]
-    internal struct af { }
 
     [StructLayout(LayoutKind.Sequential, Size = 16), NativeCppClass]
     internal struct NameVector { }
