@@ -317,14 +317,13 @@ internal unsafe partial class Module1
         return iterator;
     }
 
-    internal static bool IsSameIterator(std.NameIterator* iterator, std.NameIterator* _Right)
+    internal static bool IsDifferentIterator(std.NameIterator* iterator, std.NameIterator* _Right)
     {
         int container = *(int*)iterator;
         if (container == 0 || container != *(int*)_Right)
         {
             _invalid_parameter_noinfo();
         }
-        // Despite its name, this returns true when the two positions differ.
         return *(int*)((byte*)iterator + 4) != *(int*)((byte*)_Right + 4);
     }
 

@@ -102,10 +102,10 @@ internal partial class Module1
 
     internal static unsafe int ComputeIteratorDistance(std.VectorBase* self, std.VectorBase* _Right)
     {
-        var _Mypair1 = (uint)(*(int*)self);
+        int container = *(int*)self;
         // Both iterators must belong to the same container, and that container must be set.
         // Otherwise the invalid-parameter handler is raised before the subtraction.
-        if (_Mypair1 == 0U || (int)_Mypair1 != *(int*)_Right)
+        if (container == 0 || container != *(int*)_Right)
         {
             _invalid_parameter_noinfo();
         }
@@ -418,9 +418,6 @@ internal partial class Module1
 
     internal static unsafe void ConstructElementGuarded(std.EmptyTag* self, std.ResourceHandle* _Ptr, std.ResourceHandle* _Val)
     {
-        std.ResourceHandle* ptr;
-        var ptr2 = (void*)_Ptr;
-        ptr = _Ptr;
         var flag = false;
         // The flag records that construction finished. If ConstructString throws, the finally block releases
         // the storage through the two-argument delete.
@@ -439,7 +436,7 @@ internal partial class Module1
         {
             if (!flag)
             {
-                delete((void*)ptr, ptr2);
+                delete(_Ptr, _Ptr);
             }
         }
     }
@@ -501,9 +498,6 @@ internal partial class Module1
 
     internal static unsafe void ConstructElementGuardedNoAlloc(std.ResourceHandle* _Ptr, std.ResourceHandle* _Val)
     {
-        std.ResourceHandle* ptr;
-        var ptr2 = (void*)_Ptr;
-        ptr = _Ptr;
         var flag = false;
         // Same guard as the allocator form: if construction throws, the storage is released.
         try
@@ -519,7 +513,7 @@ internal partial class Module1
         {
             if (!flag)
             {
-                delete((void*)ptr, ptr2);
+                delete(_Ptr, _Ptr);
             }
         }
     }
@@ -756,17 +750,16 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool IsTreeMapIteratorEqual(std.TreeMap.const_iterator* self, std.TreeMap.const_iterator* _Right)
+    internal static unsafe bool IsTreeMapIteratorNotEqual(std.TreeMap.const_iterator* self, std.TreeMap.const_iterator* _Right)
     {
-        var _Mypair1 = (uint)(*(int*)self);
+        int container = *(int*)self;
         // Comparing iterators from different containers, or from no container, raises the
         // invalid-parameter handler first.
-        if (_Mypair1 == 0U || (int)_Mypair1 != *(int*)_Right)
+        if (container == 0 || container != *(int*)_Right)
         {
             _invalid_parameter_noinfo();
         }
 
-        // Despite the name, this returns true when the two node pointers differ.
         return *(int*)((nint)self + 4) != *(int*)((nint)_Right + 4);
     }
 
@@ -784,15 +777,14 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool IsTreeMultiMapIteratorEqual(std.TreeMultiMap.const_iterator* self, std.TreeMultiMap.const_iterator* _Right)
+    internal static unsafe bool IsTreeMultiMapIteratorNotEqual(std.TreeMultiMap.const_iterator* self, std.TreeMultiMap.const_iterator* _Right)
     {
-        var _Mypair1 = (uint)(*(int*)self);
-        if (_Mypair1 == 0U || (int)_Mypair1 != *(int*)_Right)
+        int container = *(int*)self;
+        if (container == 0 || container != *(int*)_Right)
         {
             _invalid_parameter_noinfo();
         }
 
-        // Despite the name, this returns true when the node pointers differ.
         return *(int*)((nint)self + 4) != *(int*)((nint)_Right + 4);
     }
 
@@ -860,8 +852,8 @@ internal partial class Module1
     [return: MarshalAs(UnmanagedType.U1)]
     internal static unsafe bool IsTreeSetRangeEqual(std.TreeSetRange* self, std.TreeSetRange* _Right)
     {
-        var _Mypair1 = (uint)(*(int*)self);
-        if (_Mypair1 == 0U || (int)_Mypair1 != *(int*)_Right)
+        int container = *(int*)self;
+        if (container == 0 || container != *(int*)_Right)
         {
             _invalid_parameter_noinfo();
         }
@@ -886,8 +878,8 @@ internal partial class Module1
     [return: MarshalAs(UnmanagedType.U1)]
     internal static unsafe bool IsTreeSetIteratorEqual(std.TreeSet.const_iterator* self, std.TreeSet.const_iterator* _Right)
     {
-        var _Mypair1 = (uint)(*(int*)self);
-        if (_Mypair1 == 0U || (int)_Mypair1 != *(int*)_Right)
+        int container = *(int*)self;
+        if (container == 0 || container != *(int*)_Right)
         {
             _invalid_parameter_noinfo();
         }
@@ -899,8 +891,8 @@ internal partial class Module1
     [return: MarshalAs(UnmanagedType.U1)]
     internal static unsafe bool IsTreeSetIteratorNotEqual(std.TreeSet.const_iterator* self, std.TreeSet.const_iterator* _Right)
     {
-        var _Mypair1 = (uint)(*(int*)self);
-        if (_Mypair1 == 0U || (int)_Mypair1 != *(int*)_Right)
+        int container = *(int*)self;
+        if (container == 0 || container != *(int*)_Right)
         {
             _invalid_parameter_noinfo();
         }
@@ -972,8 +964,8 @@ internal partial class Module1
     [return: MarshalAs(UnmanagedType.U1)]
     internal static unsafe bool IsSetRangeKeyEqual(std.SetRangeKey* self, std.SetRangeKey* _Right)
     {
-        var _Mypair1 = (uint)(*(int*)self);
-        if (_Mypair1 == 0U || (int)_Mypair1 != *(int*)_Right)
+        int container = *(int*)self;
+        if (container == 0 || container != *(int*)_Right)
         {
             _invalid_parameter_noinfo();
         }
@@ -1004,8 +996,8 @@ internal partial class Module1
     [return: MarshalAs(UnmanagedType.U1)]
     internal static unsafe bool IsTreeMultiSetIteratorEqual(std.TreeMultiSet.const_iterator* self, std.TreeMultiSet.const_iterator* _Right)
     {
-        var _Mypair1 = (uint)(*(int*)self);
-        if (_Mypair1 == 0U || (int)_Mypair1 != *(int*)_Right)
+        int container = *(int*)self;
+        if (container == 0 || container != *(int*)_Right)
         {
             _invalid_parameter_noinfo();
         }
@@ -1016,8 +1008,8 @@ internal partial class Module1
     [return: MarshalAs(UnmanagedType.U1)]
     internal static unsafe bool IsTreeMultiSetIteratorNotEqual(std.TreeMultiSet.const_iterator* self, std.TreeMultiSet.const_iterator* _Right)
     {
-        var _Mypair1 = (uint)(*(int*)self);
-        if (_Mypair1 == 0U || (int)_Mypair1 != *(int*)_Right)
+        int container = *(int*)self;
+        if (container == 0 || container != *(int*)_Right)
         {
             _invalid_parameter_noinfo();
         }
@@ -1087,8 +1079,8 @@ internal partial class Module1
     [return: MarshalAs(UnmanagedType.U1)]
     internal static unsafe bool IsMultiSetRangeKeyEqual(std.MultiSetRangeKey* self, std.MultiSetRangeKey* _Right)
     {
-        var _Mypair1 = (uint)(*(int*)self);
-        if (_Mypair1 == 0U || (int)_Mypair1 != *(int*)_Right)
+        int container = *(int*)self;
+        if (container == 0 || container != *(int*)_Right)
         {
             _invalid_parameter_noinfo();
         }

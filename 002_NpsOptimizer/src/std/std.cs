@@ -25,10 +25,8 @@ namespace std
         [SpecialName]
         public static unsafe void Release(NativeHandle* c) {
             // A zero pointer means nothing is owned, so only a nonzero pointer is deleted.
-            uint val = c->ptr;
-            uint val2 = val;
-            if (val2 != 0) {
-                Module1.delete(val2);
+            if (c->ptr != 0) {
+                Module1.delete(c->ptr);
             }
             // Zeroing all three fields leaves an empty handle, so a second Release deletes
             // nothing.
