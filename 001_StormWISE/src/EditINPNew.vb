@@ -308,7 +308,6 @@ Public Class EditINPNew
 
         'Add a new member to the set, and add to datagridview(s),
         'Open up a small form to add a value to the selected set
-        Dim newItem As New String("")
         Dim addForm As New AddMember
 
         If addForm.ShowDialog = Windows.Forms.DialogResult.OK Then
