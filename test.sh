@@ -4,7 +4,7 @@ set -euo pipefail
 cd "$(dirname "$0")"
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 status=0
-for project in 002_NpsOptimizer/tests/NpsOptimizer.Tests/NpsOptimizer.Tests.csproj 001_StormWISE/tests/StormWISE.Tests/StormWISE.Tests.vbproj; do
+for project in NpsOptimizer/tests/NpsOptimizer.Tests/NpsOptimizer.Tests.csproj StormWISE/tests/StormWISE.Tests/StormWISE.Tests.vbproj; do
     dotnet build "$project" -nologo -v q
     dir=$(dirname "$project")
     name=$(basename "$project" | sed 's/\.[a-z]*proj$//')
