@@ -429,7 +429,7 @@ internal unsafe partial class Module1
         return (datacomponent.ComponentType*)((byte*)_Pnode + 12);
     }
 
-    internal static std.TypeNameMap* InitSetHeadNode(std.TypeNameMap* set, std.NodeRef* _Parg, std.TypeNameNodeAllocator* _Al)
+    internal static std.TypeNameMap* InitTypeNameMapHead(std.TypeNameMap* set, std.NodeRef* _Parg, std.TypeNameNodeAllocator* _Al)
     {
         std.TypeNameTree._Node* head = AllocateHeadNode(set);
         *(std.TypeNameTree._Node**)((byte*)set + 4) = head;
@@ -441,14 +441,14 @@ internal unsafe partial class Module1
         return set;
     }
 
-    internal static std.TypeNameMap.iterator* MakeSetIterator(std.TypeNameMap* set, std.TypeNameMap.iterator* result)
+    internal static std.TypeNameMap.iterator* MakeTypeNameMapIterator(std.TypeNameMap* set, std.TypeNameMap.iterator* result)
     {
         *(int*)((byte*)result + 4) = *(int*)((byte*)set + 4);
         *(std.TypeNameMap**)result = set;
         return result;
     }
 
-    internal static std.TypeNameMap.iterator* FindSetEntry(std.TypeNameMap* set, std.TypeNameMap.iterator* result, datacomponent.ComponentType* _Keyval)
+    internal static std.TypeNameMap.iterator* FindTypeNameEntry(std.TypeNameMap* set, std.TypeNameMap.iterator* result, datacomponent.ComponentType* _Keyval)
     {
         // The lookup runs before the null check on the container. The check only guards the
         // iterator's owner field.
@@ -463,12 +463,12 @@ internal unsafe partial class Module1
         return result;
     }
 
-    internal static std.TypeNameNodeAllocator* GetSetNodeAllocatorSelf(std.TypeNameNodeAllocator* allocator)
+    internal static std.TypeNameNodeAllocator* GetTypeNameNodeAllocatorSelf(std.TypeNameNodeAllocator* allocator)
     {
         return allocator;
     }
 
-    internal static std.TypeNameNodeAllocator* AssignSetNodeAllocator(std.TypeNameNodeAllocator* allocator, std.TypeNameNodeAllocator* other)
+    internal static std.TypeNameNodeAllocator* AssignTypeNameNodeAllocator(std.TypeNameNodeAllocator* allocator, std.TypeNameNodeAllocator* other)
     {
         return allocator;
     }
@@ -561,7 +561,7 @@ internal unsafe partial class Module1
         return (npsopt.NpsOptName*)((byte*)_Pnode + 12);
     }
 
-    internal static std.NameComponentMap* InitNameList(std.NameComponentMap* list, std.SourceRef* _Parg, std.StateTag* _Al)
+    internal static std.NameComponentMap* InitNameComponentMapHead(std.NameComponentMap* list, std.SourceRef* _Parg, std.StateTag* _Al)
     {
         std.NameComponentTree._Node* head = AllocateHeadNode(list);
         *(std.NameComponentTree._Node**)((byte*)list + 4) = head;
@@ -910,7 +910,7 @@ internal unsafe partial class Module1
         return view;
     }
 
-    internal static bool SetIterEquals(std.TypeNameMap.const_iterator* iterator, std.TypeNameMap.const_iterator* _Right)
+    internal static bool TypeNameMapIterEquals(std.TypeNameMap.const_iterator* iterator, std.TypeNameMap.const_iterator* _Right)
     {
         int container = *(int*)iterator;
         if (container == 0 || container != *(int*)_Right)
@@ -920,7 +920,7 @@ internal unsafe partial class Module1
         return *(int*)((byte*)iterator + 4) == *(int*)((byte*)_Right + 4);
     }
 
-    internal static std.TypeNameTree._Node* GetSetIteratorNode(std.TypeNameMap.const_iterator* iterator)
+    internal static std.TypeNameTree._Node* GetTypeNameMapIteratorNode(std.TypeNameMap.const_iterator* iterator)
     {
         return *(std.TypeNameTree._Node**)((byte*)iterator + 4);
     }
@@ -988,19 +988,19 @@ internal unsafe partial class Module1
         return (std.TypeNamePair*)((byte*)_Pnode + 12);
     }
 
-    internal static uint GetSetSize(std.TypeNameMap* set)
+    internal static uint GetTypeNameMapSize(std.TypeNameMap* set)
     {
         // The element count is kept at offset 8 of the container.
         return (uint)(*(int*)((byte*)set + 8));
     }
 
-    internal static std.TypeNameTree._Node** GetSetHeadSlot(std.TypeNameMap* set)
+    internal static std.TypeNameTree._Node** GetTypeNameMapHeadSlot(std.TypeNameMap* set)
     {
         // Returns the head node's right link at offset 8, not the head node itself.
         return (std.TypeNameTree._Node**)(*(byte**)((byte*)set + 4) + 8);
     }
 
-    internal static std.SetPairScaffold* InitEmptySetPair(std.SetPairScaffold* pair, std.NodeRef* _Parg, std.TypeNameNodeAllocator* _Al)
+    internal static std.SetPairScaffold* InitEmptyTypeNamePair(std.SetPairScaffold* pair, std.NodeRef* _Parg, std.TypeNameNodeAllocator* _Al)
     {
         return pair;
     }
@@ -1010,12 +1010,12 @@ internal unsafe partial class Module1
         return (datacomponent.ComponentType*)_Val;
     }
 
-    internal static void FreeSetNode(std.OoHandle* allocator, std.TypeNameTree._Node* _Ptr, uint count)
+    internal static void FreeTypeNameNode(std.OoHandle* allocator, std.TypeNameTree._Node* _Ptr, uint count)
     {
         delete((void*)_Ptr);
     }
 
-    internal static void DiscardSetNodeRef(std.OpHandle* allocator, std.TypeNameTree._Node** _Ptr)
+    internal static void DiscardTypeNameNodeRef(std.OpHandle* allocator, std.TypeNameTree._Node** _Ptr)
     {
     }
 
