@@ -144,7 +144,7 @@ internal unsafe partial class Module1
 
     internal static std.NameComponentMap.iterator* FinalizeIterator(std.NameComponentMap.iterator* iterator)
     {
-        ZeroIterator((std.NameComponentMap.const_iterator*)iterator);
+        ResetConstIterator((std.NameComponentMap.const_iterator*)iterator);
         return iterator;
     }
 
@@ -648,7 +648,7 @@ internal unsafe partial class Module1
 
     internal static std.NameComponentMap.const_iterator* FinalizeConstIterator(std.NameComponentMap.const_iterator* iterator)
     {
-        ZeroIterator(iterator);
+        ResetConstIterator(iterator);
         return iterator;
     }
 

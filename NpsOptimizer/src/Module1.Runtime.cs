@@ -300,18 +300,6 @@ internal unsafe partial class Module1
     internal static void IncrementTreeIterator(std.TreeMultiSet.const_iterator* it) { Increment(it, 41); }
     internal static void DecrementTreeIterator(std.TreeMultiSet.const_iterator* it) { Decrement(it, 41); }
 
-    internal static void ZeroIterator(std.TreeBase.const_iterator* it)
-    {
-        *(int*)it = 0;
-        *(int*)((byte*)it + 4) = 0;
-    }
-
-    internal static void ZeroIterator(std.NameComponentMap.const_iterator* it)
-    {
-        *(int*)it = 0;
-        *(int*)((byte*)it + 4) = 0;
-    }
-
     /// <summary>A zeroed node block: links, value and flags all 0.</summary>
     internal static int NewNode(uint size)
     {

@@ -139,7 +139,7 @@ internal partial class Module1
 
     internal static unsafe std.TreeBase.iterator* ConvertTreeIterator(std.TreeBase.iterator* self)
     {
-        ZeroIterator((std.TreeBase.const_iterator*)self);
+        ResetTreeConstIterator((std.TreeBase.const_iterator*)self);
         return self;
     }
 
@@ -194,7 +194,7 @@ internal partial class Module1
 
     internal static unsafe std.TreeBase.const_iterator* ClearTreeConstIterator(std.TreeBase.const_iterator* self)
     {
-        ZeroIterator(self);
+        ResetTreeConstIterator(self);
         return self;
     }
 
