@@ -850,7 +850,7 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool IsTreeSetRangeEqual(std.TreeSetRange* self, std.TreeSetRange* _Right)
+    internal static unsafe bool IsTreeSetRangeNotEqual(std.TreeSetRange* self, std.TreeSetRange* _Right)
     {
         int container = *(int*)self;
         if (container == 0 || container != *(int*)_Right)
@@ -962,7 +962,7 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool IsSetRangeKeyEqual(std.SetRangeKey* self, std.SetRangeKey* _Right)
+    internal static unsafe bool IsSetRangeKeyNotEqual(std.SetRangeKey* self, std.SetRangeKey* _Right)
     {
         int container = *(int*)self;
         if (container == 0 || container != *(int*)_Right)
@@ -1077,7 +1077,7 @@ internal partial class Module1
     }
 
     [return: MarshalAs(UnmanagedType.U1)]
-    internal static unsafe bool IsMultiSetRangeKeyEqual(std.MultiSetRangeKey* self, std.MultiSetRangeKey* _Right)
+    internal static unsafe bool IsMultiSetRangeKeyNotEqual(std.MultiSetRangeKey* self, std.MultiSetRangeKey* _Right)
     {
         int container = *(int*)self;
         if (container == 0 || container != *(int*)_Right)
